@@ -3,7 +3,6 @@ Partial Public Class Form1
 
 #Region " Windows Form Designer generated code "
 
-    Public WithEvents MenuLinesNice, MenuLinesChique, MenuLinesPosh As System.Windows.Forms.MenuItem
 #End Region
 
 #Region " Variables "

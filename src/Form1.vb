@@ -150,7 +150,6 @@ Friend WithEvents MenuHint As System.Windows.Forms.MenuItem
 Friend WithEvents MenuCompare180 As System.Windows.Forms.MenuItem
 Friend WithEvents MenuDLX As System.Windows.Forms.MenuItem
 Friend WithEvents MenuJigsaw As System.Windows.Forms.MenuItem
-Friend WithEvents MenuRedo As System.Windows.Forms.MenuItem
 Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
 Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
 Friend WithEvents MenuHelpInfo As System.Windows.Forms.MenuItem
@@ -192,8 +191,6 @@ Friend WithEvents MenuToggle9 As System.Windows.Forms.MenuItem
 Friend WithEvents MenuRestrictSep As System.Windows.Forms.MenuItem
 Friend WithEvents MenuRestrict As System.Windows.Forms.MenuItem
 Friend WithEvents MenuWords As System.Windows.Forms.MenuItem
-Friend WithEvents MenuHor As System.Windows.Forms.MenuItem
-Friend WithEvents MenuVer As System.Windows.Forms.MenuItem
 Friend WithEvents MenuNewJigsaw As System.Windows.Forms.MenuItem
 Friend WithEvents ConfigBox As System.Windows.Forms.PictureBox
 Friend WithEvents GridBox As System.Windows.Forms.PictureBox
