@@ -1,0 +1,139 @@
+Imports System.Collections.Concurrent
+Imports System.Reflection
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs test bodies on one long-lived UI thread, answers message boxes and reaches Form1's
+''' handlers the way a key, a click or a menu does.
+''' </summary>
+Public Module Gui
+    Private ReadOnly Work As New BlockingCollection(Of Action)
+    Private UiThread As Thread
+
+    Public Sub Run(ByVal body As Action)
+        If UiThread Is Nothing Then
+            UiThread = New Thread(Sub()
+                                      For Each w As Action In Work.GetConsumingEnumerable()
+                                          w()
+                                      Next
+                                  End Sub)
+            UiThread.IsBackground = True
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.Start()
+        End If
+        Dim failure As Exception = Nothing
+        Dim done As New ManualResetEvent(False)
+        Work.Add(Sub()
+                     Try
+                         Hashes.Initialize()
+                         BitMask.Initialize()
+                         body()
+                     Catch ex As Exception
+                         failure = ex
+                     Finally
+                         done.Set()
+                     End Try
+                 End Sub)
+        done.WaitOne()
+        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+    End Sub
+
+    Public Function Data(ByVal name As String) As String
+        Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
+    End Function
+
+    ''' <summary>
+    ''' A new main window; the test runner's own arguments reach it as a file it cannot open, and
+    ''' the message about that is answered.
+    ''' </summary>
+    Public Function NewForm() As Form1
+        Using New Dialogs("OK")
+            Dim f As New Form1
+            f.Show()
+            Application.DoEvents()
+            Return f
+        End Using
+    End Function
+
+    Public Function PuzzleOf(ByVal f As Form1) As Puzzle
+        Return CType(GetType(Form1).GetField("Puzzle", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Puzzle)
+    End Function
+
+    Public Function OpenedForm(ByVal file As String) As Form1
+        Dim f As Form1 = NewForm()
+        Dim p As Puzzle = PuzzleOf(f)
+        f.OpenDlg.FileName = file
+        Assert.True(p.OpenFromFile(file))
+        Call [Protected](f, "InitPlayMode")
+        Return f
+    End Function
+
+    Public Function [Protected](ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Dim t As Type = target.GetType()
+        Do
+            Dim m As MethodInfo = t.GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+            If m IsNot Nothing Then Return m.Invoke(target, args)
+            t = t.BaseType
+        Loop
+    End Function
+
+    Public Sub Press(ByVal f As Form1, ByVal key As Keys)
+        [Protected](f, "OnKeyDown", New KeyEventArgs(key))
+    End Sub
+
+    Public Sub Type(ByVal f As Form1, ByVal text As String)
+        For Each c As Char In text
+            [Protected](f, "OnKeyPress", New KeyPressEventArgs(c))
+        Next
+    End Sub
+
+    Public Sub Click(ByVal f As Form1, ByVal cell As Integer, Optional ByVal button As MouseButtons = MouseButtons.Left)
+        Dim c As Cell = PuzzleOf(f).Cells(cell)
+        [Protected](f.GridBox, "OnMouseDown", New MouseEventArgs(button, 1, c.X + 10, c.Y + 10, 0))
+    End Sub
+End Module
+
+''' <summary>
+''' While in use, answers each message box with the button named answer and keeps its caption and
+''' text.
+''' </summary>
+Public Class Dialogs
+    Implements IDisposable
+
+    Public Shown As New List(Of String)
+    Private ReadOnly Answer As String
+    Private WithEvents Timer As New System.Windows.Forms.Timer With {.Interval = 50}
+
+    Public Sub New(ByVal answer As String)
+        Me.Answer = answer
+        Timer.Start()
+    End Sub
+
+    Private Sub Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.GetType().Name = "MessageBoxForm" Then
+                Dim text As String = f.Text
+                For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                    If fi.FieldType Is GetType(String) Then text &= "|" & CStr(fi.GetValue(f))
+                Next
+                Shown.Add(text)
+                For Each b As Control In f.Controls
+                    If TypeOf b Is Button AndAlso b.Text.Replace("&", "") = Answer Then CType(b, Button).PerformClick()
+                Next
+            End If
+        Next
+    End Sub
+
+    Public ReadOnly Property All As String
+        Get
+            Return String.Join(Environment.NewLine, Shown)
+        End Get
+    End Property
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Timer.Stop()
+        Timer.Dispose()
+    End Sub
+End Class
