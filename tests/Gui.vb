@@ -37,24 +37,31 @@ Public Module Gui
                      End Try
                  End Sub)
         done.WaitOne()
-        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+        If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
     End Sub
 
     Public Function Data(ByVal name As String) As String
         Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
     End Function
 
+    Private Main As Form1
+    Public StartMessages As String
+
     ''' <summary>
-    ''' A new main window; the test runner's own arguments reach it as a file it cannot open, and
-    ''' the message about that is answered.
+    ''' The one main window, as the program keeps one puzzle a run, after File > New. The test
+    ''' runner's own arguments reach it at its start as a file it cannot open; that message is kept.
     ''' </summary>
-    Public Function NewForm() As Form1
-        Using New Dialogs("OK")
-            Dim f As New Form1
-            f.Show()
-            Application.DoEvents()
-            Return f
-        End Using
+    Public Function MainForm() As Form1
+        If Main Is Nothing Then
+            Using d As New Dialogs("OK")
+                Main = New Form1
+                Main.Show()
+                Application.DoEvents()
+                StartMessages = d.All
+            End Using
+        End If
+        Main.MenuNew.PerformClick()
+        Return Main
     End Function
 
     Public Function PuzzleOf(ByVal f As Form1) As Puzzle
@@ -62,11 +69,11 @@ Public Module Gui
     End Function
 
     Public Function OpenedForm(ByVal file As String) As Form1
-        Dim f As Form1 = NewForm()
-        Dim p As Puzzle = PuzzleOf(f)
-        f.OpenDlg.FileName = file
-        Assert.True(p.OpenFromFile(file))
-        Call [Protected](f, "InitPlayMode")
+        Dim f As Form1 = MainForm()
+        Assert.True(PuzzleOf(f).OpenFromFile(file))
+        f.Text = "SumoCue [" + IO.Path.GetFileNameWithoutExtension(file) + "]"
+        [Protected](f, "InitPlayMode")
+        [Protected](f, "CheckCrossWordMode")
         Return f
     End Function
 
@@ -96,35 +103,45 @@ Public Module Gui
 End Module
 
 ''' <summary>
-''' While in use, answers each message box with the button named answer and keeps its caption and
-''' text.
+''' While in use, answers each dialog (a message box or one of SumoCue's forms) with the button named
+''' answer, after prepare has filled it in, and keeps each message box's caption and text.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
 
     Public Shown As New List(Of String)
     Private ReadOnly Answer As String
+    Private ReadOnly Prepare As Action(Of Form)
     Private WithEvents Timer As New System.Windows.Forms.Timer With {.Interval = 50}
 
-    Public Sub New(ByVal answer As String)
+    Public Sub New(ByVal answer As String, Optional ByVal prepare As Action(Of Form) = Nothing)
         Me.Answer = answer
+        Me.Prepare = prepare
         Timer.Start()
     End Sub
 
     Private Sub Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Timer.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.GetType().Name = "MessageBoxForm" Then
-                Dim text As String = f.Text
-                For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
-                    If fi.FieldType Is GetType(String) Then text &= "|" & CStr(fi.GetValue(f))
-                Next
-                Shown.Add(text)
-                For Each b As Control In f.Controls
-                    If TypeOf b Is Button AndAlso b.Text.Replace("&", "") = Answer Then CType(b, Button).PerformClick()
-                Next
-            End If
+            If TypeOf f Is Form1 OrElse Not f.Visible Then Continue For
+            Dim text As String = f.Text
+            For Each fi As FieldInfo In f.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                If fi.FieldType Is GetType(String) Then text &= "|" & CStr(fi.GetValue(f))
+            Next
+            Shown.Add(text)
+            If Prepare IsNot Nothing Then Prepare(f)
+            Dim b As Button = FindButton(f)
+            If b IsNot Nothing Then b.PerformClick() Else f.Close()
         Next
     End Sub
+
+    Private Function FindButton(ByVal parent As Control) As Button
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = Answer Then Return CType(c, Button)
+            Dim b As Button = FindButton(c)
+            If b IsNot Nothing Then Return b
+        Next
+        Return Nothing
+    End Function
 
     Public ReadOnly Property All As String
         Get

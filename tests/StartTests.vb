@@ -25,7 +25,6 @@ Public Class StartTests
     Public Sub NewGivesEmptyPuzzleInSetupMode()
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))
-                f.Text = "SumoCue [killer]"
                 Dim p As Puzzle = PuzzleOf(f)
                 Assert.True(p.PlayMode)
                 f.MenuNew.PerformClick()
@@ -34,7 +33,6 @@ Public Class StartTests
                 Assert.Equal("Setup", f.SBPanel1.Text)
                 Assert.All(p.Cells, Sub(c) Assert.Equal(0, c.Cage.StartSum))
                 Assert.All(p.Cells, Sub(c) Assert.Equal(1, c.Cage.Cells.Count))
-                f.Close()
             End Sub)
     End Sub
 
