@@ -3,7 +3,7 @@ Imports System.Diagnostics
 Public Class StartTests
 
     <Fact>
-    Public Sub StartWithFileOpensItInPlayMode()
+    Public Sub StartWithFileOpensItInPlayModeAndExitCloses()
         Dim exe As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SumoCue.exe")
         Dim p As Process = Process.Start(New ProcessStartInfo("mono", """" & exe & """ """ & Data("killer.sum") & """") With {.UseShellExecute = False})
         Try
@@ -16,8 +16,11 @@ Public Class StartTests
                 Threading.Thread.Sleep(500)
             Next
             Assert.Contains("SumoCue [killer]", title)
+            ' File > Exit, clicked where the menu draws them.
+            Process.Start(New ProcessStartInfo("xdotool", "search --name ""SumoCue \[killer\]"" mousemove --window %1 14 10 click 1 sleep 1 mousemove --window %1 28 169 click 1") With {.UseShellExecute = False}).WaitForExit()
+            Assert.True(p.WaitForExit(10000))
         Finally
-            p.Kill()
+            If Not p.HasExited Then p.Kill()
         End Try
     End Sub
 
