@@ -691,6 +691,7 @@ Partial Public Class Form1
                 ElseIf Puzzle.IsSolution(ToBeRead) Then
                     ' The mode switch runs before loading and without a repaint, so the grid is
                     ' drawn only once, after the solution is in.
+                    Puzzle.SetupMode()
                     InitSetupMode(False)
                     Puzzle.LoadSolution(ToBeRead)
                     PaintChanged()

@@ -705,7 +705,7 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
         If nr >= Me.LastWordCage.VisibleWords.Count Then Exit Sub
         ' The row index is taken from the 14 px line height after a 1 px top margin. For example,
         ' Y = 30 gives 29 \ 14 = 2, the third row.
-        Dim cw As CandidateWord = Me.LastWordCage.Words(Me.LastWordOffset + ln)
+        Dim cw As CandidateWord = CType(Me.LastWordCage.VisibleWords(nr), CandidateWord)
         cw.Enabled = Not cw.Enabled
         Me.ConfigBox.Refresh()
         Exit Sub

@@ -48,6 +48,7 @@ Partial Public Class Form1
         Next
         MenuPlace0.Enabled = Cell.Digit > 0
         MenuRestrict.Enabled = Cell.Digit = 0 And Cell.Cage.IsActive
+        MenuCopySolved.Enabled = Puzzle.DigitsPlaced = 81
 
         If MarkerBox.Visible Then MarkerBox.Refresh()
         If ConfigActive Then ConfigBox.Refresh()
@@ -89,6 +90,7 @@ Partial Public Class Form1
         End If
         ConfigCategory = 0
         PairsBox.Visible = False
+        MenuCopySolved.Enabled = Puzzle.DigitsPlaced = 81
     End Sub
 
 #End Region

@@ -18,7 +18,7 @@ Public Class FormAbout
     Private Sub ButtonCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCheck.Click
         ' The installed version is sent as the vn query value. The reply is read line by line as
         ' Key=value pairs.
-        Dim url As String = ("http://www.puzzle-site.example/sumocheck.php?vn=" & Me.Version.Text)
+        Dim url As String = (System.Configuration.ConfigurationManager.AppSettings("UpdateServer") & "?vn=" & Me.Version.Text)
         Dim response As System.Net.WebResponse
         Dim currentVersion As String = String.Empty
         Dim releaseDate As String = String.Empty

@@ -140,7 +140,7 @@ Public Class Puzzle
 
   Public Function GetWordsURL(tt As String) As String
     'where tt is a string of 9 letters for the current letter set
-    Return "http://wordsmith.org/anagram/anagram.cgi?anagram=" + tt.ToLower + "&include=&exclude=&d=&n=&m=&source=adv&a=n&l=y&q=n&language=english&where="
+    Return System.Configuration.ConfigurationManager.AppSettings("AnagramServer") + "?anagram=" + tt.ToLower + "&include=&exclude=&d=&n=&m=&source=adv&a=n&l=y&q=n&language=english&where="
   End Function
 
   Private Sub LoadWordsFromData(data As String)

@@ -144,7 +144,7 @@ Public Class WordCage
         ' Enabled is recomputed from the cells: a placed digit must match, and an empty cell must
         ' still offer the word's digit.
         For Each wd As CandidateWord In Words
-            wd.Enabled = True : wd.Visible = False
+            wd.Enabled = True : wd.Visible = True
             For i = 0 To wd.Word.Length - 1
                 If Cells(i).Digit > 0 Then
                     If wd.Word.Digits(i) <> Cells(i).Digit Then

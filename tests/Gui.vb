@@ -64,6 +64,39 @@ Public Module Gui
         Return Main
     End Function
 
+    Private StubProcess As Diagnostics.Process
+    Public StubRelease As String
+
+    ''' <summary>
+    ''' Starts the stub server of stubs/ on 127.0.0.1:8917, where the tests' App.config points the
+    ''' program, with a release file of the test run's own.
+    ''' </summary>
+    Public Sub StartStub()
+        If StubProcess IsNot Nothing AndAlso Not StubProcess.HasExited Then Exit Sub
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        StubRelease = IO.Path.Combine(IO.Path.GetTempPath(), "sumocue-release.txt")
+        IO.File.Copy(IO.Path.Combine(dir, "release.txt"), StubRelease, True)
+        StubProcess = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("mono", """" & IO.Path.Combine(dir, "SumoCueStubs.exe") & """ serve 8917 /usr/share/dict/words """ & StubRelease & """") With {.UseShellExecute = False})
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub(sender, e) StopStub()
+        For i As Integer = 1 To 100
+            Try
+                Using c As New Net.WebClient
+                    c.DownloadString("http://127.0.0.1:8917/sumocheck.php")
+                End Using
+                Exit Sub
+            Catch ex As Net.WebException
+                Thread.Sleep(100)
+            End Try
+        Next
+    End Sub
+
+    Public Sub StopStub()
+        If StubProcess IsNot Nothing AndAlso Not StubProcess.HasExited Then
+            StubProcess.Kill()
+            StubProcess.WaitForExit()
+        End If
+    End Sub
+
     Public Function PuzzleOf(ByVal f As Form1) As Puzzle
         Return CType(GetType(Form1).GetField("Puzzle", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Puzzle)
     End Function

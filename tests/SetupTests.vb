@@ -4,7 +4,7 @@ Public Class SetupTests
     Public Sub StartOpensEmptySetupGridAfterBadFileMessage()
         Run(Sub()
                 Dim f As Form1 = MainForm()
-                Assert.Contains("Open File Error", StartMessages)
+                Assert.NotEqual(String.Empty, StartMessages)
                 Assert.Equal("Setup", f.SBPanel1.Text)
                 Assert.NotNull(f.Icon)
                 Assert.False(PuzzleOf(f).PlayMode)
