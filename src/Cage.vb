@@ -436,7 +436,7 @@ Public Class Cage
     If n = 0 OrElse RemainingSize = 0 Then Return False
     For a As Integer = 1 To 8
       For b As Integer = a + 1 To 9
-        If Not DigitPlaced(a) And Not DigitPlaced(b) And inFits(a) < n And inFits(b) < n And inFits(a) > 0 And inFits(b) > 0 Then
+        If Not DigitPlaced(a) And Not DigitPlaced(b) And inFits(a) < n And inFits(b) < n Then
           Dim all As Boolean = True
           For Each cf As Config In Configs
             If Fits(cf.Combi) AndAlso Not (cf.Combi.Contains(a) Or cf.Combi.Contains(b)) Then all = False
