@@ -43,6 +43,23 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub OpenUnknownFormatWarnsAndKeepsPuzzle()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                Dim file As String = IO.Path.GetTempFileName()
+                IO.File.WriteAllText(file, "hello" & vbLf)
+                f.OpenDlg.FileName = file
+                Using d As New Dialogs("Open|OK")
+                    f.MenuOpen.PerformClick()
+                    Assert.Contains("File does not have a format recognized by SumoCue", d.All)
+                End Using
+                Assert.Equal("SumoCue [killer]", f.Text)
+                Assert.True(PuzzleOf(f).PlayMode)
+                IO.File.Delete(file)
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub CopyPsAndOpenPsFileGiveSameCages()
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))

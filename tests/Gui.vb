@@ -101,12 +101,16 @@ Public Module Gui
         Return CType(GetType(Form1).GetField("Puzzle", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Puzzle)
     End Function
 
+    ''' <summary>
+    ''' File > Open..., with the file chosen in the dialog.
+    ''' </summary>
     Public Function OpenedForm(ByVal file As String) As Form1
         Dim f As Form1 = MainForm()
-        Assert.True(PuzzleOf(f).OpenFromFile(file))
-        f.Text = "SumoCue [" + IO.Path.GetFileNameWithoutExtension(file) + "]"
-        [Protected](f, "InitPlayMode")
-        [Protected](f, "CheckCrossWordMode")
+        f.OpenDlg.FileName = file
+        Using New Dialogs("Open")
+            f.MenuOpen.PerformClick()
+        End Using
+        Assert.Equal("SumoCue [" + IO.Path.GetFileNameWithoutExtension(file) + "]", f.Text)
         Return f
     End Function
 
@@ -137,18 +141,19 @@ End Module
 
 ''' <summary>
 ''' While in use, answers each dialog (a message box or one of SumoCue's forms) with the button named
-''' answer, after prepare has filled it in, and keeps each message box's caption and text.
+''' in answer (names split by |), after prepare has filled it in, and keeps each dialog's caption
+''' and text.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
 
     Public Shown As New List(Of String)
-    Private ReadOnly Answer As String
+    Private ReadOnly Answers() As String
     Private ReadOnly Prepare As Action(Of Form)
     Private WithEvents Timer As New System.Windows.Forms.Timer With {.Interval = 50}
 
     Public Sub New(ByVal answer As String, Optional ByVal prepare As Action(Of Form) = Nothing)
-        Me.Answer = answer
+        Answers = answer.Split("|"c)
         Me.Prepare = prepare
         Timer.Start()
     End Sub
@@ -169,7 +174,7 @@ Public Class Dialogs
 
     Private Function FindButton(ByVal parent As Control) As Button
         For Each c As Control In parent.Controls
-            If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = Answer Then Return CType(c, Button)
+            If TypeOf c Is Button AndAlso Answers.Contains(c.Text.Replace("&", "")) Then Return CType(c, Button)
             Dim b As Button = FindButton(c)
             If b IsNot Nothing Then Return b
         Next
