@@ -76,6 +76,14 @@ Public Class CrosswordTests
                 Assert.Equal(3, wc.VisibleWords.Count)
                 f.MenuLetters.PerformClick()
                 Assert.True(p.ShowLetters)
+                Using d As New Dialogs("OK")
+                    For i As Integer = 1 To 200
+                        f.MenuStep.PerformClick()
+                    Next
+                    Assert.Equal(String.Empty, d.All)
+                End Using
+                Assert.Equal("Puzzle solved", f.SBPanel6.Text)
+                Assert.Equal("LOAN", String.Concat(Enumerable.Range(0, 4).Select(Function(i) p.Letters(p.Cells(i).Digit - 1))))
             End Sub)
     End Sub
 
