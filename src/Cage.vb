@@ -275,20 +275,20 @@ Public Class Cage
   End Function
 
   ''' <summary>
-  ''' Counts the fitting combinations (optionally only those holding digit need) and, per digit,
-  ''' how many of them hold it.
+  ''' The fitting combinations (optionally only those holding digit need); inFits counts, per
+  ''' digit, how many of them hold it.
   ''' </summary>
-  Private Function CountFits(ByVal inFits() As Integer, ByVal need As Integer) As Integer
-    Dim n As Integer = 0
+  Private Function FittingCombis(ByVal inFits() As Integer, ByVal need As Integer) As List(Of Combi)
+    Dim found As New List(Of Combi)
     For Each cf As Config In Configs
       If Fits(cf.Combi) AndAlso (need = 0 OrElse cf.Combi.Contains(need)) Then
-        n += 1
+        found.Add(cf.Combi)
         For d As Integer = 1 To 9
           If cf.Combi.Contains(d) Then inFits(d) += 1
         Next
       End If
     Next
-    Return n
+    Return found
   End Function
 
 #End Region
@@ -336,7 +336,7 @@ Public Class Cage
   ''' </summary>
   Public Function FoundLockedDigit(ByVal Execute As Boolean) As Integer
     Dim inFits(9) As Integer
-    Dim n As Integer = CountFits(inFits, 0)
+    Dim n As Integer = FittingCombis(inFits, 0).Count
     If n = 0 Then Return 0
     For d As Integer = 1 To 9
       If inFits(d) = n And Not DigitPlaced(d) Then
@@ -372,7 +372,7 @@ Public Class Cage
   ''' </summary>
   Public Function FoundSurplusDigit() As Integer
     Dim inFits(9) As Integer
-    If CountFits(inFits, 0) = 0 Then Return 0
+    If FittingCombis(inFits, 0).Count = 0 Then Return 0
     For d As Integer = 1 To 9
       If inFits(d) = 0 And Not DigitPlaced(d) And CandidateCount(d) > 0 Then Return d
     Next
@@ -409,7 +409,7 @@ Public Class Cage
         hs = Puzzle.Diagonals(houseIndex)
     End Select
     Dim inFits(9) As Integer
-    If CountFits(inFits, d) = 0 Then Return False
+    If FittingCombis(inFits, d).Count = 0 Then Return False
     Dim found As Boolean = False
     For Each ce As Cell In Cells
       If ce.Digit = 0 Then
@@ -432,16 +432,13 @@ Public Class Cage
   Public Function HasPairs() As Boolean
     PairCount = 0
     Dim inFits(9) As Integer
-    Dim n As Integer = CountFits(inFits, 0)
+    Dim fitting As List(Of Combi) = FittingCombis(inFits, 0)
+    Dim n As Integer = fitting.Count
     If n = 0 OrElse RemainingSize = 0 Then Return False
     For a As Integer = 1 To 8
       For b As Integer = a + 1 To 9
         If Not DigitPlaced(a) And Not DigitPlaced(b) And inFits(a) < n And inFits(b) < n Then
-          Dim all As Boolean = True
-          For Each cf As Config In Configs
-            If Fits(cf.Combi) AndAlso Not (cf.Combi.Contains(a) Or cf.Combi.Contains(b)) Then all = False
-          Next
-          If all Then
+          If fitting.TrueForAll(Function(cb) cb.Contains(a) Or cb.Contains(b)) Then
             Pairs(PairCount) = (a - 1) * 9 + b - 1
             PairCount += 1
           End If

@@ -137,9 +137,7 @@ Partial Public Class Form1
         Dim n As Integer = Puzzle.CellAt(e.X, e.Y)
 
         If n < 0 Then Exit Sub
-        Puzzle.SetSelected(n)
-        PaintChanged()
-        CheckCellContent()
+        MoveSelection(n)
         If e.Button = MouseButtons.Right Then ContextMenu1.Show(GridBox, New Point(e.X, e.Y))
     End Sub
 
