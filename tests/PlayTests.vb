@@ -127,4 +127,26 @@ Public Class PlayTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SolveWithoutNonetsMeetsRowsColumnsAndCages()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                Dim p As Puzzle = PuzzleOf(f)
+                f.MenuBoxes.PerformClick()
+                Try
+                    f.MenuDLX.PerformClick()
+                    Assert.Equal(81, p.DigitsPlaced)
+                    For i As Integer = 0 To 8
+                        Assert.Equal(9, p.Rows(i).Cells.Cast(Of Cell).Select(Function(c) c.Digit).Distinct().Count())
+                        Assert.Equal(9, p.Columns(i).Cells.Cast(Of Cell).Select(Function(c) c.Digit).Distinct().Count())
+                    Next
+                    For Each cg As Cage In p.Cages.Where(Function(x) x.StartSum > 0)
+                        Assert.Equal(cg.StartSum, cg.Cells.Cast(Of Cell).Sum(Function(c) c.Digit))
+                    Next
+                Finally
+                    f.MenuBoxes.PerformClick()
+                End Try
+            End Sub)
+    End Sub
+
 End Class

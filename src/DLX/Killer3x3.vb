@@ -23,7 +23,7 @@ Public Class Killer3x3
       For d As Integer = 1 To 9
         Me.Columns(81 + rc * 9 + d - 1) = New ColHeader(Me, HeaderType.Row, rc + 1, d)
         Me.Columns(162 + rc * 9 + d - 1) = New ColHeader(Me, HeaderType.Col, rc + 1, d)
-        Me.Columns(243 + rc * 9 + d - 1) = New ColHeader(Me, HeaderType.Nonet, rc + 1, d)
+        If puz.UseNonets Then Me.Columns(243 + rc * 9 + d - 1) = New ColHeader(Me, HeaderType.Nonet, rc + 1, d)
         If rc < 2 And puz.Diagonals.Enforce Then
           Me.Columns(324 + rc * 9 + d - 1) = New ColHeader(Me, HeaderType.Diag, rc + 1, d)
         End If
@@ -58,7 +58,7 @@ Public Class Killer3x3
               nd = New Node(Me.Columns(i), rw)
               nd = New Node(Me.Columns(81 + r * 9 + d - 1), rw)
               nd = New Node(Me.Columns(162 + c * 9 + d - 1), rw)
-              nd = New Node(Me.Columns(243 + puz.Cells(i).Box.Index * 9 + d - 1), rw)
+              If puz.UseNonets Then nd = New Node(Me.Columns(243 + puz.Cells(i).Box.Index * 9 + d - 1), rw)
               If puz.Diagonals.Enforce Then
                 If r = c Then nd = New Node(Me.Columns(324 + d - 1), rw)
                 If r = 8 - c Then nd = New Node(Me.Columns(333 + d - 1), rw)
