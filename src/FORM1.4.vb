@@ -141,12 +141,12 @@ Partial Public Class Form1
         '
         Me.SBPanel2.BorderStyle = System.Windows.Forms.StatusBarPanelBorderStyle.None
         Me.SBPanel2.Text = "Sum:"
-        Me.SBPanel2.Width = 30
+        Me.SBPanel2.Width = 40
         '
         'SBPanel3
         '
         Me.SBPanel3.ToolTipText = "Result of sum calculation"
-        Me.SBPanel3.Width = 50
+        Me.SBPanel3.Width = 70
         '
         'SBPanel4
         '

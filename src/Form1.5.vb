@@ -814,7 +814,9 @@ Partial Public Class Form1
 
         ' Step passes True and then refreshes every open panel and the undo state. Hint passes
         ' False and only repaints the grid.
-        If Puzzle.Solver.SolveStep(True) Then
+        If Puzzle.DigitsPlaced = 81 Then
+            SBPanel6.Text = "Puzzle solved"
+        ElseIf Puzzle.Solver.SolveStep(True) Then
             SBPanel6.Text = Puzzle.Solver.LastHint
             PaintChanged()
             If MarkerBox.Visible Then
@@ -828,8 +830,6 @@ Partial Public Class Form1
             End If
             CheckCellContent()
             CheckUndoRedo()
-        ElseIf Puzzle.DigitsPlaced = 81 Then
-            SBPanel6.Text = "Puzzle solved"
         Else
             SBPanel6.Text = "No more steps"
         End If
@@ -837,11 +837,11 @@ Partial Public Class Form1
 
     Private Sub MenuHint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuHint.Click
 
-        If Puzzle.Solver.SolveStep(False) Then
+        If Puzzle.DigitsPlaced = 81 Then
+            SBPanel6.Text = "Puzzle solved"
+        ElseIf Puzzle.Solver.SolveStep(False) Then
             SBPanel6.Text = Puzzle.Solver.LastHint
             PaintChanged()
-        ElseIf Puzzle.DigitsPlaced = 81 Then
-            SBPanel6.Text = "Puzzle solved"
         Else
             SBPanel6.Text = "No more hints"
         End If

@@ -477,6 +477,8 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
     Me.Puzzle.Moves.ForceNew = True
     Me.Puzzle.Selected.Cage.ForceLockedDigits(Me.Puzzle.Selected)
     Me.PaintChanged()
+    Me.CheckCellContent()
+    Me.CheckUndoRedo()
 
   End Sub
 

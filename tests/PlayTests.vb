@@ -149,4 +149,37 @@ Public Class PlayTests
             End Sub)
     End Sub
 
+    <Fact>
+    Public Sub HintAndStepOnASolvedGridSayPuzzleSolved()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                f.MenuDLX.PerformClick()
+                f.SBPanel6.Text = String.Empty
+                f.MenuHint.PerformClick()
+                Assert.Equal("Puzzle solved", f.SBPanel6.Text)
+                f.SBPanel6.Text = String.Empty
+                f.MenuStep.PerformClick()
+                Assert.Equal("Puzzle solved", f.SBPanel6.Text)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RestrictAsFirstMoveAfterRestartCanBeUndone()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                Dim p As Puzzle = PuzzleOf(f)
+                Click(f, 1)
+                Type(f, "6")
+                f.MenuRestart.PerformClick()
+                Assert.False(f.MenuUndo.Enabled)
+                Click(f, 3)
+                Dim before As String = p.Cells(3).MarkerString
+                Item(f, "MenuRestrict").PerformClick()
+                Assert.NotEqual(before, p.Cells(3).MarkerString)
+                Assert.True(f.MenuUndo.Enabled)
+                f.MenuUndo.PerformClick()
+                Assert.Equal(before, p.Cells(3).MarkerString)
+            End Sub)
+    End Sub
+
 End Class
