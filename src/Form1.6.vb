@@ -501,13 +501,13 @@ Partial Public Class Form1 : Inherits System.Windows.Forms.Form
   Private Sub CheckCrossWordMode()
 
     If Me.Puzzle.UseCrossWords Then
-      Me.ClientSize = New Size(534, 491)
+      Me.ClientSize = New Size(Me.ClientSize.Width, 491)
       Me.MarkerBox.Size = New Size(180, 50)
       Me.MenuLetters.Visible = True
       Me.MenuHor.Visible = True
       Me.MenuVer.Visible = True
     Else
-      Me.ClientSize = New Size(534, 471)
+      Me.ClientSize = New Size(Me.ClientSize.Width, 471)
       Me.MarkerBox.Size = New Size(180, 30)
       Me.MenuLetters.Visible = False
       Me.MenuHor.Visible = False

@@ -72,6 +72,7 @@ Public Sub New()
 				' user picks another name.
 				saveDlg.FileName = OpenDlg.FileName
 				InitPlayMode()
+				CheckCrossWordMode()
 			End If
 		Catch ex As Exception
 			MessageBox.Show(ex.ToString, "SumoCue", MessageBoxButtons.OK, MessageBoxIcon.Error)

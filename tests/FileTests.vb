@@ -43,6 +43,16 @@ Public Class FileTests
     End Sub
 
     <Fact>
+    Public Sub OpenKeepsTheConfigurationsPanelInTheWindow()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                Click(f, 3)
+                Type(f, "X")
+                Assert.True(f.ConfigBox.Right <= f.ClientSize.Width, f.ConfigBox.Bounds.ToString() & " " & f.ClientSize.ToString())
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub OpenUnknownFormatWarnsAndKeepsPuzzle()
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))
