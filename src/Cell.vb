@@ -1324,6 +1324,8 @@ Public Class Cell
     End Property
 
     Public Function SeparatorRight(ByVal cs As LineCharSet) As String
+        ' The last column takes the set's vertical side character.
+        If Column.Index = 8 Then Return cs.VerticalSide.ToString
         Return cs.GetChar(CellRight.Cage IsNot Cage, False, False, CellRight.Cage IsNot Cage).ToString
     End Function
 
@@ -1334,6 +1336,8 @@ Public Class Cell
     End Function
 
     Public Function SeparatorDown(ByVal cs As LineCharSet, ByVal w As Integer) As String
+        ' The last row takes the set's horizontal side character.
+        If RowIndex = 8 Then Return New String(cs.HorizontalSide, w)
         Return New String(cs.GetChar(False, CellDown.Cage IsNot Cage, CellDown.Cage IsNot Cage, False), w)
     End Function
 
@@ -1344,11 +1348,11 @@ Public Class Cell
     End Function
 
     Public Function SeparatorRightDown(ByVal cs As LineCharSet) As String
-        ' On the last row or column the wrap-around neighbours would add a line, so yu and xl are
-        ' forced False there.
-        Dim yu As Boolean = ((CellDown.Cage IsNot CellDown.CellRight.Cage) And (Row.Index < 8))
-        Dim xl As Boolean = ((CellRight.Cage IsNot CellRight.CellDown.Cage) And (Column.Index < 8))
-        Return cs.GetChar(CellRight.Cage IsNot Cage, CellDown.Cage IsNot Cage, xl, yu).ToString
+        ' The neighbours wrap around the grid, so on the last row or column the grid's edge is a
+        ' line and no line runs beyond it.
+        Dim yu As Boolean = ((CellDown.Cage IsNot CellDown.CellRight.Cage) Or (Column.Index = 8)) And (Row.Index < 8)
+        Dim xl As Boolean = ((CellRight.Cage IsNot CellRight.CellDown.Cage) Or (Row.Index = 8)) And (Column.Index < 8)
+        Return cs.GetChar(CellRight.Cage IsNot Cage Or Column.Index = 8, CellDown.Cage IsNot Cage Or Row.Index = 8, xl, yu).ToString
     End Function
 
 #End Region

@@ -915,8 +915,8 @@ Partial Public Class Form1
         lcs = New LineCharSet(MenuLinesNice.Checked, MenuLinesChique.Checked, MenuLinesPosh.Checked)
 
         ' Two columns are added to the widest candidate list: one for the leading space and one
-        ' spare, so every cell lines up.
-        ColWidth = Puzzle.MostCandidates + 2
+        ' spare, so every cell lines up. The column is never narrower than a cage sum "(45)".
+        ColWidth = Math.Max(Puzzle.MostCandidates + 2, 4)
 
         Content = lcs.TopLeft
 

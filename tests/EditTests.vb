@@ -35,6 +35,53 @@ Public Class EditTests
     End Sub
 
     <Fact>
+    Public Sub CopySumsAndMarksOfAFullGridLinesUp()
+        Run(Sub()
+                Dim f As Form1 = OpenedForm(Data("killer.sum"))
+                For n As Integer = 0 To 80
+                    Click(f, n)
+                    Type(f, Solution(n))
+                Next
+                f.MenuCopyMarks1.PerformClick()
+                Dim lines() As String = Clipboard.GetText().Split(CChar(vbLf))
+                Assert.Contains("(15)", lines(1))
+                Assert.Single(lines.Select(Function(l) l.Length).Distinct())
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CopyDrawsTheOuterBorderAroundACageAlongTheLastRowOrColumn()
+        Run(Sub()
+                Dim f As Form1 = MainForm()
+                For Each cage As Func(Of Integer, Integer) In {Function(i) 72 + i, Function(i) 8 + 9 * i}
+                    Dim sq As String = "SumoCueV1"
+                    For n As Integer = 0 To 80
+                        Dim cell As Integer = n
+                        Dim inCage As Boolean = Enumerable.Range(0, 9).Any(Function(i) cage(i) = cell)
+                        If n = cage(0) Then
+                            sq &= "=45"
+                        ElseIf inCage Then
+                            sq &= "+" & cage(0)
+                        Else
+                            sq &= "=" & Solution(n)
+                        End If
+                    Next
+                    Clipboard.SetText(sq)
+                    f.MenuPaste.PerformClick()
+                    For Each style As MenuItem In {f.MenuLinesSimple, f.MenuLinesNice, f.MenuLinesChique, f.MenuLinesPosh}
+                        style.PerformClick()
+                        For Each copy As MenuItem In {f.MenuCopyText, f.MenuCopyMarks1}
+                            copy.PerformClick()
+                            Dim lines() As String = Clipboard.GetText().Split(CChar(vbLf))
+                            Assert.DoesNotContain(" ", lines(0) & lines(lines.Length - 1))
+                            Assert.All(lines, Sub(l) Assert.False(l.StartsWith(" ") Or l.EndsWith(" "), l))
+                        Next
+                    Next
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub PasteOpensPuzzleStringsAndLoadsDigits()
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))
