@@ -57,6 +57,7 @@ Partial Public Class Form1
         Me.Text = "SumoCue [" + IO.Path.GetFileNameWithoutExtension(OpenDlg.FileName) + "]"
         saveDlg.FileName = OpenDlg.FileName
 
+        MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
         InitPlayMode()
         ' Crossword mode is checked after play mode is set up, because InitPlayMode does not
         ' handle it.
@@ -658,9 +659,10 @@ Partial Public Class Form1
             Puzzle.GetRandomSolution()
 
             PaintChanged()
-            Cursor = Cursors.Default
         Catch ex As Exception
             MessageBox.Show(ex.ToString, "Internal Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            Cursor = Cursors.Default
         End Try
 
     End Sub

@@ -73,8 +73,9 @@ Public Class FormHelp
         End If
         ft.Dispose()
         ' A scroll-driven repaint starts p at minus the scroll value, so it must not redefine the
-        ' range. When Value is 0, p ends as the full text height.
+        ' range. p ends as the text height less the scroll value, which is added back.
         If Not Scrolling Then
+            p += VScrollBar1.Value
             VScrollBar1.Maximum = p
             ' Paging by the visible height less 12 pixels keeps a strip of the previous page in
             ' view.

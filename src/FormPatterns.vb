@@ -41,10 +41,11 @@ Public Class FormPatterns
         Dim i, j, n As Integer
 
         ' Slot from click position, row-major over 4 columns: X=250, Y=130 gives row 1, column 2,
-        ' slot 6, which is item 6 plus the scroll value.
+        ' slot 6, which is item 6 plus the scroll value. A blank slot or the margin selects nothing.
         i = e.Y \ PatHeight
         j = e.X \ PatWidth
         n = i * Cols + j
+        If i >= Rows Or j >= Cols Or n + VScrollBar1.Value >= Patterns.Items.Count Then Exit Sub
         If n + VScrollBar1.Value <> SelectedIndex Then
             SelectedIndex = n + VScrollBar1.Value
             pbPatterns.Refresh()

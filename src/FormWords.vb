@@ -81,7 +81,7 @@ Partial Public Class FormWords
 			Dim responseReader As New StreamReader(responseStream, responseEncoding)
 			Dim printFlag As Boolean = False
 			Dim words As String = String.Empty
-			Dim line As String = responseReader.ReadLine.Trim
+			Dim line As String = responseReader.ReadLine?.Trim
 			While line IsNot Nothing
 				' Only lines between the PRE tags are taken as words, and one-character lines are
 				' skipped.

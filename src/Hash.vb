@@ -59,8 +59,8 @@ Public Class Hash
       End If
     Next
 
-    ' Members stays Nothing for the empty set.
-    If Me.Count > 0 Then ReDim Me.Members(Me.Count - 1)
+    ' Members is an empty array for the empty set.
+    ReDim Me.Members(Me.Count - 1)
 
     ' Counts which three-bit blocks (0-2, 3-5, 6-8) hold a member: Index 9, with bits 0 and 3,
     ' gives 2.

@@ -797,11 +797,12 @@ Public Class Puzzle
   Public Function CellAt(ByVal x As Integer, _
                          ByVal y As Integer) As Integer
     ' Integer division by the cell size gives the column. For example, an x of Cells(0).X + 2 *
-    ' Width + 5 gives column 2, and row 4 would then give cell 38.
+    ' Width + 5 gives column 2, and row 4 would then give cell 38. It truncates toward zero, so a
+    ' point left of or above the grid is tested on its own.
     Dim i As Integer = (x - Cells(0).X) \ CellPainter.Width
-    If i < 0 Or i > 8 Then Return -1
+    If i < 0 Or i > 8 Or x < Cells(0).X Then Return -1
     Dim j As Integer = (y - Cells(0).Y) \ CellPainter.Height
-    If j < 0 Or j > 8 Then Return -1
+    If j < 0 Or j > 8 Or y < Cells(0).Y Then Return -1
     Return j * 9 + i
   End Function
 
@@ -1107,9 +1108,10 @@ Public Class Puzzle
         Return False
       End If
 
-      ' A cell with a zero sum is keyed by its own index rather than its cage id.
+      ' A cell with a zero sum is the root of its own cage, whatever its cage id.
       If sumValue(i) = 0 Then 'cellNumb is cage root
-        cageNumb = i
+        cageArray(i) = i
+        Continue For
       End If
       ' The first cell seen with a given key becomes the root of that cage. Later cells with the
       ' same key join it.
@@ -1204,7 +1206,7 @@ Public Class Puzzle
     Dim fileReader As StreamReader = New StreamReader(fileName)
     Dim Data As String = fileReader.ReadLine
 
-    If Data.StartsWith("3x3::k:") Or Data.StartsWith("3x3:d:k:") Then
+    If Data IsNot Nothing AndAlso (Data.StartsWith("3x3::k:") Or Data.StartsWith("3x3:d:k:")) Then
       fileReader.Close()
       Return OpenPS(Data)
     End If

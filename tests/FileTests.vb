@@ -18,6 +18,14 @@ Public Class FileTests
                 Assert.True(f.MenuJigsaw.Checked)
                 Assert.Equal(0, p.Cells(3).JigIndex)
                 Assert.Equal(1, p.Cells(5).JigIndex)
+                Using New Dialogs("Select", Sub(d) [Protected](CType(d, FormPatterns).pbPatterns, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 130, 130, 0)))
+                    f.MenuNewJigsaw.PerformClick()
+                End Using
+                Assert.Equal(1, p.Cells(3).JigIndex)
+                Dim file As String = IO.Path.GetTempFileName()
+                IO.File.WriteAllText(file, "N=Long;Me" & vbLf & "J=" & New String("1"c, 82) & vbLf)
+                Assert.False(CType(New JigsawPatterns(file).Items(0), JigsawPattern).IsValid)
+                IO.File.Delete(file)
             End Sub)
     End Sub
 
@@ -57,12 +65,14 @@ Public Class FileTests
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))
                 Dim file As String = IO.Path.GetTempFileName()
-                IO.File.WriteAllText(file, "hello" & vbLf)
-                f.OpenDlg.FileName = file
-                Using d As New Dialogs("Open|OK")
-                    f.MenuOpen.PerformClick()
-                    Assert.Contains("File does not have a format recognized by SumoCue", d.All)
-                End Using
+                For Each content As String In {"hello" & vbLf, ""}
+                    IO.File.WriteAllText(file, content)
+                    f.OpenDlg.FileName = file
+                    Using d As New Dialogs("Open|OK")
+                        f.MenuOpen.PerformClick()
+                        Assert.Contains("File does not have a format recognized by SumoCue", d.All)
+                    End Using
+                Next
                 Assert.Equal("SumoCue [killer]", f.Text)
                 Assert.True(PuzzleOf(f).PlayMode)
                 IO.File.Delete(file)
@@ -81,6 +91,14 @@ Public Class FileTests
                 p.Clear(False)
                 Assert.True(p.OpenFromFile(file))
                 Assert.Equal(sq, p.GetSQString())
+                ' Cell 0 without a sum, and cage id 0 on the 15-cage of cells 1 and 2.
+                Dim ps() As String = Clipboard.GetText().Split(":"c)
+                ps(3) = "0" : ps(4) = "3840" : ps(5) = "3840"
+                IO.File.WriteAllText(file, String.Join(":", ps))
+                Assert.True(p.OpenFromFile(file))
+                Assert.Equal(1, p.Cells(0).Cage.Cells.Count)
+                Assert.Equal(2, p.Cells(1).Cage.Cells.Count)
+                Assert.Equal(15, p.Cells(1).Cage.StartSum)
                 IO.File.Delete(file)
             End Sub)
     End Sub

@@ -4,10 +4,19 @@ Public Class HelpTests
     Public Sub InfoShowsHelpForTheMode()
         Run(Sub()
                 Dim f As Form1 = MainForm()
-                Using d As New Dialogs("Close")
+                Dim maxima As New List(Of Integer)
+                Using d As New Dialogs("Close", Sub(h)
+                                                    Dim help As FormHelp = CType(h, FormHelp)
+                                                    help.PictureBox1.Refresh()
+                                                    maxima.Add(help.VScrollBar1.Maximum)
+                                                    help.VScrollBar1.Value = 10
+                                                    help.PictureBox1.Refresh()
+                                                    maxima.Add(help.VScrollBar1.Maximum)
+                                                End Sub)
                     f.MenuHelpInfo.PerformClick()
                     Assert.Contains("SumoCue Help", d.All)
                 End Using
+                Assert.Equal(maxima(0), maxima(1))
             End Sub)
     End Sub
 

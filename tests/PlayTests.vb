@@ -124,6 +124,12 @@ Public Class PlayTests
                 f.MenuSetup.PerformClick()
                 f.MenuDLX.PerformClick()
                 Assert.Equal("Puzzle solved", f.SBPanel6.Text)
+                Dim s As New SumoCue.DLX.Killer3x3(p)
+                s.Solve()
+                s.Clear()
+                s.Solve()
+                Assert.Equal(1, s.SolutionCount)
+                Assert.Empty(Hashes.Item(Hashes.Maximum).Complement())
             End Sub)
     End Sub
 

@@ -208,12 +208,13 @@ Public MustInherit Class Problem
 
   ''' <summary>
   ''' Re-enables every row and gives each a fresh random number, so each run of FindRandomSolution
-  ''' can choose differently.
+  ''' can choose differently. The spare slots past the last row are skipped.
   ''' </summary>
   Public Overridable Sub Clear()
 
     Dim rand As New Random
     For x As Integer = Me.Rows.GetUpperBound(0) To 0 Step -1
+      If Me.Rows(x) Is Nothing Then Continue For
       If Not Me.Rows(x).Enabled Then
         Me.Rows(x).Enable()
       End If

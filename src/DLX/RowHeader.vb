@@ -7,7 +7,8 @@ Public Class RowHeader
   Public FirstNode As Node
   Public CellIndex As Integer
   Public Digit As Integer
-  Public Enabled As Boolean
+  ' Every row is linked into its columns when built, so it starts enabled.
+  Public Enabled As Boolean = True
   Public RandomID As Integer
   Public IsCage As Boolean
   Public IsWord As Boolean
