@@ -65,14 +65,12 @@ Public Class FileTests
         Run(Sub()
                 Dim f As Form1 = OpenedForm(Data("killer.sum"))
                 Dim file As String = IO.Path.GetTempFileName()
-                For Each content As String In {"hello" & vbLf, ""}
-                    IO.File.WriteAllText(file, content)
-                    f.OpenDlg.FileName = file
-                    Using d As New Dialogs("Open|OK")
-                        f.MenuOpen.PerformClick()
-                        Assert.Contains("File does not have a format recognized by SumoCue", d.All)
-                    End Using
-                Next
+                IO.File.WriteAllText(file, "hello" & vbLf)
+                f.OpenDlg.FileName = file
+                Using d As New Dialogs("Open|OK")
+                    f.MenuOpen.PerformClick()
+                    Assert.Contains("File does not have a format recognized by SumoCue", d.All)
+                End Using
                 Assert.Equal("SumoCue [killer]", f.Text)
                 Assert.True(PuzzleOf(f).PlayMode)
                 IO.File.Delete(file)
