@@ -57,7 +57,6 @@ Partial Public Class Form1
         Me.Text = "SumoCue [" + IO.Path.GetFileNameWithoutExtension(OpenDlg.FileName) + "]"
         saveDlg.FileName = OpenDlg.FileName
 
-        MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
         InitPlayMode()
         ' Crossword mode is checked after play mode is set up, because InitPlayMode does not
         ' handle it.
@@ -162,6 +161,7 @@ Partial Public Class Form1
         MenuJigsaw.Enabled = Puzzle.HasJigsaws
         MenuJigsaw.Checked = Puzzle.Jigsaws.Enforce
         MenuBoxes.Checked = Puzzle.Boxes.Enforce
+        MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
 
         CheckCellContent()
         CheckUndoRedo()
@@ -678,15 +678,11 @@ Partial Public Class Form1
 
                 If ToBeRead.StartsWith("3x3::k:") Or ToBeRead.StartsWith("3x3:d:k:") Then
                     If Puzzle.OpenPS(ToBeRead) Then
-                        ' InitPlayMode never sets MenuDiagonals, so it is synced here from the
-                        ' newly opened puzzle.
-                        MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
                         InitPlayMode()
                         Me.Text = "SumoCue [untitled]"
                     End If
                 ElseIf ToBeRead.StartsWith("SumoCueV1") Then
                     If Puzzle.OpenSC(ToBeRead) Then
-                        MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
                         InitPlayMode()
                         Me.Text = "SumoCue [untitled]"
                     End If

@@ -71,7 +71,6 @@ Public Sub New()
 				' Saving after a command-line load writes back to the same file unless the
 				' user picks another name.
 				saveDlg.FileName = OpenDlg.FileName
-				MenuDiagonals.Checked = Puzzle.Diagonals.Enforce
 				InitPlayMode()
 				CheckCrossWordMode()
 			End If

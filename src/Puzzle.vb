@@ -800,9 +800,9 @@ Public Class Puzzle
     ' Width + 5 gives column 2, and row 4 would then give cell 38. It truncates toward zero, so a
     ' point left of or above the grid is tested on its own.
     Dim i As Integer = (x - Cells(0).X) \ CellPainter.Width
-    If i < 0 Or i > 8 Or x < Cells(0).X Then Return -1
+    If x < Cells(0).X Or i > 8 Then Return -1
     Dim j As Integer = (y - Cells(0).Y) \ CellPainter.Height
-    If j < 0 Or j > 8 Or y < Cells(0).Y Then Return -1
+    If y < Cells(0).Y Or j > 8 Then Return -1
     Return j * 9 + i
   End Function
 
