@@ -85,9 +85,9 @@ Public Class Cell
         Puzzle = p
         Index = n
         ' Index 23 gives row 2 and column 5, so box 0*3+1 = 1 and position 2*3+2 = 8 in that box.
-        RowIndex = CInt(n \ 9)
+        RowIndex = n \ 9
         ColIndex = n Mod 9
-        BoxIndex = CInt(RowIndex \ 3) * 3 + CInt(ColIndex \ 3)   ' 0 to 8
+        BoxIndex = (RowIndex \ 3) * 3 + ColIndex \ 3   ' 0 to 8
         BoxPos = (RowIndex Mod 3) * 3 + (ColIndex Mod 3)         ' 0 to 8
         JigIndex = -1
         JigPos = -1
@@ -154,7 +154,7 @@ Public Class Cell
 
     Public ReadOnly Property DefaultCage() As Cage
         Get
-            Return CType(Puzzle.Cages(Index), Cage)
+            Return Puzzle.Cages(Index)
         End Get
     End Property
 
@@ -516,7 +516,7 @@ Public Class Cell
     ''' <summary>
     ''' Same numbering as TopImageID, keyed on the cell below.
     ''' </summary>
-    Private Function BotImageID() As Integer
+    Private Function BottomImageID() As Integer
         If (Puzzle.PlayMode = True) And (Puzzle.HasMultiCellCages = False) Then                        ' case 1: play - cage root
             If (Puzzle.DigitsPlaced = 81) Then Return 11
             Return 7
@@ -550,7 +550,7 @@ Public Class Cell
     ''' <summary>
     ''' Same numbering as TopImageID, keyed on the cell to the left.
     ''' </summary>
-    Private Function LefImageID() As Integer
+    Private Function LeftImageID() As Integer
         If (Puzzle.PlayMode = True) And (Puzzle.HasMultiCellCages = False) Then
             If (Puzzle.DigitsPlaced = 81) Then Return 11                 ' single cage solved
             Return 7
@@ -584,7 +584,7 @@ Public Class Cell
     ''' <summary>
     ''' Same numbering as TopImageID, keyed on the cell to the right.
     ''' </summary>
-    Private Function RigImageID() As Integer
+    Private Function RightImageID() As Integer
         If (Puzzle.PlayMode = True) And (Puzzle.HasMultiCellCages = False) Then
             If (Puzzle.DigitsPlaced = 81) Then Return 11    ' single cage solved
             Return 7
@@ -617,27 +617,21 @@ Public Class Cell
 
     Public Sub Paint(ByVal g As Graphics)
         Try
-            Dim bru As SolidBrush           ' cell fill brush
             Dim pen As Pen                  ' cage "fillin" pen
             If Puzzle.DigitsPlaced = 81 Then
-                bru = Brushes.Ivory
                 pen = Pens.Ivory
             Else
-                bru = CellPainter.BackBrush
                 pen = CellPainter.CageBack
                 If (Puzzle.PlayMode) Then                                                   ' ******** velocity change **********
                     ' And binds tighter than Or, so this reads (selected and not subtracted) or
                     ' added, the same test as IsHighlighted.
                     If (Cage.Selected) And (SubtractFromSum = False) Or (AddToSum) Then
-                        bru = CellPainter.BackBrushHi
                         pen = CellPainter.CageBackHi
                     End If
                     If (Puzzle.FilterDigit > 0) Then
                         If Candidates(Puzzle.FilterDigit).Available Then
-                            bru = CellPainter.FilterLo
                             pen = CellPainter.FilterLoPen
                             If (Cage.Selected) And (SubtractFromSum = False) Or (AddToSum) Then
-                                bru = CellPainter.FilterHi
                                 pen = CellPainter.FilterHiPen
                             End If
                         End If
@@ -649,9 +643,9 @@ Public Class Cell
             ' YB - 3 place the right and bottom strips and corners against the far edges.
             g.DrawImage(CellPainter.CenterImages(CenterImageID), X + 4, Y + 4)
             g.DrawImage(CellPainter.TopImages(TopImageID), X + 2, Y)
-            g.DrawImage(CellPainter.LefImages(LefImageID), X, Y + 2)
-            g.DrawImage(CellPainter.RigImages(RigImageID), XR - 3, Y + 2)
-            g.DrawImage(CellPainter.BotImages(BotImageID), X + 2, YB - 3)
+            g.DrawImage(CellPainter.LeftImages(LeftImageID), X, Y + 2)
+            g.DrawImage(CellPainter.RightImages(RightImageID), XR - 3, Y + 2)
+            g.DrawImage(CellPainter.BottomImages(BottomImageID), X + 2, YB - 3)
 
             g.DrawImage(CellPainter.TopLeftImages(TopLeftImageID), X, Y)
             g.DrawImage(CellPainter.TopRightImages(TopRightImageID), XR - 3, Y)
@@ -673,18 +667,16 @@ Public Class Cell
             Dim partiallyInCages As Boolean = False
             Dim partiallyInCagesRight As Boolean = False
             If Me.Cage.IsActive Then
-                ' YU, YD, XL and XR are 2 when the neighbour on that side lies outside this cage
-                ' and 0 when it shares it. XL and XR hide the fields of the same name until the
-                ' End If, so the jag code below writes Me.XL and Me.XR for screen coordinates.
-                ' From the next block on, bare XL and XR are the fields again.
-                Dim YU As Integer = 2                                                   ' second usually
-                If (CellUp.Cage.Index = Cage.Index) Then YU = 0                         ' zero if cell above in cage
-                Dim YD As Integer = 2
-                If (CellDown.Cage.Index = Cage.Index) Then YD = 0
-                Dim XL As Integer = 2
-                If (CellLeft.Cage.Index = Cage.Index) Then XL = 0
-                Dim XR As Integer = 2
-                If (CellRight.Cage.Index = Cage.Index) Then XR = 0
+                ' EdgeUp, EdgeDown, EdgeLeft and EdgeRight are 2 when the neighbour on that side lies
+                ' outside this cage and 0 when it shares it.
+                Dim EdgeUp As Integer = 2                                                   ' second usually
+                If (CellUp.Cage.Index = Cage.Index) Then EdgeUp = 0                         ' zero if cell above in cage
+                Dim EdgeDown As Integer = 2
+                If (CellDown.Cage.Index = Cage.Index) Then EdgeDown = 0
+                Dim EdgeLeft As Integer = 2
+                If (CellLeft.Cage.Index = Cage.Index) Then EdgeLeft = 0
+                Dim EdgeRight As Integer = 2
+                If (CellRight.Cage.Index = Cage.Index) Then EdgeRight = 0
 
                 Dim cp As Pen = CagePen
 
@@ -713,7 +705,7 @@ Public Class Cell
                 ' so the cage only touches this corner. The pen lines paint the corner in
                 ' background colour, then the two cp lines draw the diagonal join.
                 ' partiallyInCages stops the top-left stub further down from drawing over it.
-                If (YU = 2) And (XL = 2) And (CellUp.CellLeft.Cage.Index = Cage.Index) Then     ' jag in top left corner
+                If (EdgeUp = 2) And (EdgeLeft = 2) And (CellUp.CellLeft.Cage.Index = Cage.Index) Then     ' jag in top left corner
                     partiallyInCages = True             ' prevents drawing redundant stuff
                     g.DrawLine(pen, Me.XL + 0, Me.YT + 0, Me.XL + 2, Me.YT + 2)
                     g.DrawLine(pen, Me.XL + 1, Me.YT + 0, Me.XL + 3, Me.YT + 2)
@@ -724,7 +716,7 @@ Public Class Cell
                     g.DrawLine(cp, Me.XL + 3, Me.YT + 0, Me.XL + 5, Me.YT + 2)
                 End If
 
-                If (YU = 2) And (XR = 2) And (CellUp.CellRight.Cage.Index = Cage.Index) Then    ' jag in top right corner
+                If (EdgeUp = 2) And (EdgeRight = 2) And (CellUp.CellRight.Cage.Index = Cage.Index) Then    ' jag in top right corner
                     g.DrawLine(pen, Me.XR - 0, Me.YT + 0, Me.XR - 2, Me.YT + 2)
                     g.DrawLine(pen, Me.XR - 1, Me.YT + 0, Me.XR - 3, Me.YT + 2)
                     g.DrawLine(pen, Me.XR - 0, Me.YT + 1, Me.XR - 2, Me.YT + 3)
@@ -734,7 +726,7 @@ Public Class Cell
                     g.DrawLine(cp, Me.XR - 3, Me.YT + 0, Me.XR - 5, Me.YT + 2)
                 End If
 
-                If (YD = 2) And (XL = 2) And (CellDown.CellLeft.Cage.Index = Cage.Index) Then
+                If (EdgeDown = 2) And (EdgeLeft = 2) And (CellDown.CellLeft.Cage.Index = Cage.Index) Then
                     g.DrawLine(pen, Me.XL + 0, Me.YB - 0, Me.XL + 2, Me.YB - 2)
                     g.DrawLine(pen, Me.XL + 1, Me.YB - 0, Me.XL + 3, Me.YB - 2)
                     g.DrawLine(pen, Me.XL + 0, Me.YB - 1, Me.XL + 2, Me.YB - 3)
@@ -744,7 +736,7 @@ Public Class Cell
                     g.DrawLine(cp, Me.XL + 3, Me.YB - 0, Me.XL + 5, Me.YB - 2)
                 End If
 
-                If (YD = 2) And (XR = 2) And (CellDown.CellRight.Cage.Index = Cage.Index) Then
+                If (EdgeDown = 2) And (EdgeRight = 2) And (CellDown.CellRight.Cage.Index = Cage.Index) Then
                     partiallyInCagesRight = True
                     g.DrawLine(pen, Me.XR - 0, Me.YB - 0, Me.XR - 2, Me.YB - 2)
                     g.DrawLine(pen, Me.XR - 1, Me.YB - 0, Me.XR - 3, Me.YB - 2)
@@ -832,8 +824,8 @@ Public Class Cell
                             ' Candidate i sits in a 3 by 3 grid, 11 px apart across and 10 px
                             ' down, 6 px in. Candidate 5 lands at X+17, Y+16 and candidate 9 at
                             ' X+28, Y+26.
-                            Dim p As Integer = X + CInt((i - 1) Mod 3) * 11 + 6
-                            Dim q As Integer = Y + CInt((i - 1) \ 3) * 10 + 6
+                            Dim p As Integer = X + ((i - 1) Mod 3) * 11 + 6
+                            Dim q As Integer = Y + ((i - 1) \ 3) * 10 + 6
                             Dim s As String = i.ToString
                             If (Puzzle.ShowLetters) And (Me.Cage.IsActive = False) Then
                                 s = Puzzle.Letters(i - 1).ToString()
@@ -857,14 +849,13 @@ Public Class Cell
     ''' </summary>
     Public Sub Print(ByVal g As Graphics, ByVal PoX As Integer, ByVal PoY As Integer)
         Try
-            Dim bru As SolidBrush = Brushes.White
             Dim pen1 As Pen = Pens.White            ' cage back
             Dim pen2 As Pen = Pens.Black            ' cage back
-            Dim bru2 As SolidBrush = Brushes.Black ' text brush
+            Dim bru As SolidBrush = Brushes.Black ' text brush
             g.DrawImage(CellPainter.TopImages(TopImageID), PoX + X + 2, PoY + Y)
-            g.DrawImage(CellPainter.LefImages(LefImageID), PoX + X, PoY + Y + 2)
-            g.DrawImage(CellPainter.RigImages(RigImageID), PoX + XR - 3, PoY + Y + 2)
-            g.DrawImage(CellPainter.BotImages(BotImageID), PoX + X + 2, PoY + YB - 3)
+            g.DrawImage(CellPainter.LeftImages(LeftImageID), PoX + X, PoY + Y + 2)
+            g.DrawImage(CellPainter.RightImages(RightImageID), PoX + XR - 3, PoY + Y + 2)
+            g.DrawImage(CellPainter.BottomImages(BottomImageID), PoX + X + 2, PoY + YB - 3)
 
             g.DrawImage(CellPainter.TopLeftImages(TopLeftImageID), PoX + X, PoY + Y)
             g.DrawImage(CellPainter.TopRightImages(TopRightImageID), PoX + XR - 3, PoY + Y)
@@ -879,18 +870,16 @@ Public Class Cell
             Dim partiallyInCages As Boolean = False
             Dim partiallyInCagesRight As Boolean = False
             If Me.Cage.IsActive Then
-                ' YU, YD, XL and XR are 2 when that neighbour is outside this cage and 0 when it
-                ' shares it. XL and XR hide the fields until the End If, so the jag code writes
-                ' Me.XL and Me.XR for coordinates; after End If, bare XL and XR are the fields
-                ' again.
-                Dim YU As Integer = 2                                                   ' second usually
-                If (CellUp.Cage.Index = Cage.Index) Then YU = 0                              ' zero if cell above in cage
-                Dim YD As Integer = 2
-                If (CellDown.Cage.Index = Cage.Index) Then YD = 0
-                Dim XL As Integer = 2
-                If (CellLeft.Cage.Index = Cage.Index) Then XL = 0
-                Dim XR As Integer = 2
-                If (CellRight.Cage.Index = Cage.Index) Then XR = 0
+                ' EdgeUp, EdgeDown, EdgeLeft and EdgeRight are 2 when that neighbour is outside this cage
+                ' and 0 when it shares it.
+                Dim EdgeUp As Integer = 2                                                   ' second usually
+                If (CellUp.Cage.Index = Cage.Index) Then EdgeUp = 0                              ' zero if cell above in cage
+                Dim EdgeDown As Integer = 2
+                If (CellDown.Cage.Index = Cage.Index) Then EdgeDown = 0
+                Dim EdgeLeft As Integer = 2
+                If (CellLeft.Cage.Index = Cage.Index) Then EdgeLeft = 0
+                Dim EdgeRight As Integer = 2
+                If (CellRight.Cage.Index = Cage.Index) Then EdgeRight = 0
 
                 If (IsCageRoot) And ((Cage.Cells.Count > 1) Or (Puzzle.PlayMode = False)) Then
                     If Cage.StartSum > 9 Then
@@ -898,10 +887,10 @@ Public Class Cell
                     Else
                         g.DrawLine(pen1, PoX + X + 4, PoY + Y + 2, PoX + X + 13, PoY + Y + 2)
                     End If
-                    g.DrawString(Cage.StartSum.ToString, CellPainter.SFont, bru2, PoX + X + 3, PoY + Y - 2)
+                    g.DrawString(Cage.StartSum.ToString, CellPainter.SFont, bru, PoX + X + 3, PoY + Y - 2)
                 End If
 
-                If (YU = 2) And (XL = 2) And (CellUp.CellLeft.Cage.Index = Cage.Index) Then     ' jag in top left corner
+                If (EdgeUp = 2) And (EdgeLeft = 2) And (CellUp.CellLeft.Cage.Index = Cage.Index) Then     ' jag in top left corner
                     partiallyInCages = True             ' prevents drawing redundant stuff
                     g.DrawLine(pen1, PoX + Me.XL + 0, PoY + YT + 0, PoX + Me.XL + 2, PoY + YT + 2)
                     g.DrawLine(pen1, PoX + Me.XL + 1, PoY + YT + 0, PoX + Me.XL + 3, PoY + YT + 2)
@@ -912,7 +901,7 @@ Public Class Cell
                     g.DrawLine(pen2, PoX + Me.XL + 3, PoY + YT + 0, PoX + Me.XL + 5, PoY + YT + 2)
                 End If
 
-                If (YU = 2) And (XR = 2) And (CellUp.CellRight.Cage.Index = Cage.Index) Then    ' jag in top right corner
+                If (EdgeUp = 2) And (EdgeRight = 2) And (CellUp.CellRight.Cage.Index = Cage.Index) Then    ' jag in top right corner
                     g.DrawLine(pen1, PoX + Me.XR - 0, PoY + YT + 0, PoX + Me.XR - 2, PoY + YT + 2)
                     g.DrawLine(pen1, PoX + Me.XR - 1, PoY + YT + 0, PoX + Me.XR - 3, PoY + YT + 2)
                     g.DrawLine(pen1, PoX + Me.XR - 0, PoY + YT + 1, PoX + Me.XR - 2, PoY + YT + 3)
@@ -922,7 +911,7 @@ Public Class Cell
                     g.DrawLine(pen2, PoX + Me.XR - 3, PoY + YT + 0, PoX + Me.XR - 5, PoY + YT + 2)
                 End If
 
-                If (YD = 2) And (XL = 2) And (CellDown.CellLeft.Cage.Index = Cage.Index) Then
+                If (EdgeDown = 2) And (EdgeLeft = 2) And (CellDown.CellLeft.Cage.Index = Cage.Index) Then
                     g.DrawLine(pen1, PoX + Me.XL + 0, PoY + YB - 0, PoX + Me.XL + 2, PoY + YB - 2)
                     g.DrawLine(pen1, PoX + Me.XL + 1, PoY + YB - 0, PoX + Me.XL + 3, PoY + YB - 2)
                     g.DrawLine(pen1, PoX + Me.XL + 0, PoY + YB - 1, PoX + Me.XL + 2, PoY + YB - 3)
@@ -932,7 +921,7 @@ Public Class Cell
                     g.DrawLine(pen2, PoX + Me.XL + 3, PoY + YB - 0, PoX + Me.XL + 5, PoY + YB - 2)
                 End If
 
-                If (YD = 2) And (XR = 2) And (CellDown.CellRight.Cage.Index = Cage.Index) Then
+                If (EdgeDown = 2) And (EdgeRight = 2) And (CellDown.CellRight.Cage.Index = Cage.Index) Then
                     partiallyInCagesRight = True
                     g.DrawLine(pen1, PoX + Me.XR - 0, PoY + YB - 0, PoX + Me.XR - 2, PoY + YB - 2)
                     g.DrawLine(pen1, PoX + Me.XR - 1, PoY + YB - 0, PoX + Me.XR - 3, PoY + YB - 2)
@@ -972,12 +961,12 @@ Public Class Cell
 
             If (Puzzle.PlayMode) Then
                 If (Digit > 0) Then
-                    g.DrawString(Digit.ToString, CellPainter.BFont, bru2, PoX + X + 11, PoY + Y + 9)
+                    g.DrawString(Digit.ToString, CellPainter.BFont, bru, PoX + X + 11, PoY + Y + 9)
                 ElseIf (Puzzle.PrintMarkers) Then
                     For i As Integer = 1 To 9
                         If (Candidates(i).Available) Then
-                            Dim p As Integer = PoX + X + CInt((i - 1) Mod 3) * 11 + 6
-                            Dim q As Integer = PoY + Y + CInt((i - 1) \ 3) * 10 + 6
+                            Dim p As Integer = PoX + X + ((i - 1) Mod 3) * 11 + 6
+                            Dim q As Integer = PoY + Y + ((i - 1) \ 3) * 10 + 6
                             g.DrawString(i.ToString, CellPainter.SFont, Brushes.Gray, p, q)
                         End If
                     Next
@@ -1350,9 +1339,9 @@ Public Class Cell
     Public Function SeparatorRightDown(ByVal cs As LineCharSet) As String
         ' The neighbours wrap around the grid, so on the last row or column the grid's edge is a
         ' line and no line runs beyond it.
-        Dim yu As Boolean = ((CellDown.Cage IsNot CellDown.CellRight.Cage) Or (Column.Index = 8)) And (Row.Index < 8)
-        Dim xl As Boolean = ((CellRight.Cage IsNot CellRight.CellDown.Cage) Or (Row.Index = 8)) And (Column.Index < 8)
-        Return cs.GetChar(CellRight.Cage IsNot Cage Or Column.Index = 8, CellDown.Cage IsNot Cage Or Row.Index = 8, xl, yu).ToString
+        Dim bottomArm As Boolean = ((CellDown.Cage IsNot CellDown.CellRight.Cage) Or (Column.Index = 8)) And (Row.Index < 8)
+        Dim rightArm As Boolean = ((CellRight.Cage IsNot CellRight.CellDown.Cage) Or (Row.Index = 8)) And (Column.Index < 8)
+        Return cs.GetChar(CellRight.Cage IsNot Cage Or Column.Index = 8, CellDown.Cage IsNot Cage Or Row.Index = 8, rightArm, bottomArm).ToString
     End Function
 
 #End Region

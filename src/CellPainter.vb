@@ -39,9 +39,9 @@ Public Class CellPainter
     ''' outermost row or column, and no dash.
     ''' </summary>
     Public Shared TopImages(11) As Bitmap
-    Public Shared LefImages(11) As Bitmap
-    Public Shared BotImages(11) As Bitmap
-    Public Shared RigImages(11) As Bitmap
+    Public Shared LeftImages(11) As Bitmap
+    Public Shared BottomImages(11) As Bitmap
+    Public Shared RightImages(11) As Bitmap
     ''' <summary>
     ''' There are 27 corner tiles per corner. Slots 0 and 1 are plain fills. Slots 2 to 26 are five
     ''' groups of five, one drawing shape per group. Within each group, the offset picks one of the
@@ -221,55 +221,55 @@ Public Class CellPainter
         For j As Integer = 0 To 11
             ' This is 4 x 39 at Height 45. Here i is the column and j the row, the reverse of the
             ' top routine, so the loop bounds stay 0..3 for i and 0..Height - 7 for j.
-            LefImages(j) = New Bitmap(4, Height - 6)
+            LeftImages(j) = New Bitmap(4, Height - 6)
         Next
         ' paint left images
         For i As Integer = 0 To 3
             For j As Integer = 0 To Height - 7
-                LefImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
-                LefImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
+                LeftImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
+                LeftImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
                 ' The column layout matches the top strips' row layout: two columns of grid
                 ' background, a dashed column (j Mod 5 = 2 is a gap), then a light column.
                 Select Case i
                     Case 0, 1
-                        LefImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        LefImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        LefImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        LefImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        LefImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        LeftImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        LeftImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        LeftImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        LeftImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        LeftImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
                     Case 2
                         If j Mod 5 = 2 Then
-                            LefImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
-                            LefImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
-                            LefImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
-                            LefImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
-                            LefImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
+                            LeftImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
+                            LeftImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
+                            LeftImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
+                            LeftImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
+                            LeftImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
                         Else
-                            LefImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
-                            LefImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
-                            LefImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
-                            LefImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
-                            LefImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
+                            LeftImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
+                            LeftImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
+                            LeftImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
+                            LeftImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
+                            LeftImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
                         End If
                     Case 3
-                        LefImages(2).SetPixel(i, j, GridColors.CageLite) ' Cage-Lo
-                        LefImages(3).SetPixel(i, j, GridColors.CageLite) ' Cage-Hi
-                        LefImages(4).SetPixel(i, j, GridColors.FiltLite) ' Filt-Lo
-                        LefImages(5).SetPixel(i, j, GridColors.FiltLite) ' Filt-Hi
-                        LefImages(6).SetPixel(i, j, GridColors.DoneLite) ' Vals-Hi
+                        LeftImages(2).SetPixel(i, j, GridColors.CageLite) ' Cage-Lo
+                        LeftImages(3).SetPixel(i, j, GridColors.CageLite) ' Cage-Hi
+                        LeftImages(4).SetPixel(i, j, GridColors.FiltLite) ' Filt-Lo
+                        LeftImages(5).SetPixel(i, j, GridColors.FiltLite) ' Filt-Hi
+                        LeftImages(6).SetPixel(i, j, GridColors.DoneLite) ' Vals-Hi
                 End Select
                 If i = 0 Then ' selection layer - selected
-                    LefImages(7).SetPixel(i, j, GridColors.CageLite)
-                    LefImages(8).SetPixel(i, j, GridColors.CageLite)
-                    LefImages(9).SetPixel(i, j, GridColors.FiltLite)
-                    LefImages(10).SetPixel(i, j, GridColors.FiltLite)
-                    LefImages(11).SetPixel(i, j, GridColors.DoneLite)
+                    LeftImages(7).SetPixel(i, j, GridColors.CageLite)
+                    LeftImages(8).SetPixel(i, j, GridColors.CageLite)
+                    LeftImages(9).SetPixel(i, j, GridColors.FiltLite)
+                    LeftImages(10).SetPixel(i, j, GridColors.FiltLite)
+                    LeftImages(11).SetPixel(i, j, GridColors.DoneLite)
                 Else ' selection layer - deselected
-                    LefImages(7).SetPixel(i, j, GridColors.CageBackLo)
-                    LefImages(8).SetPixel(i, j, GridColors.CageBackHi)
-                    LefImages(9).SetPixel(i, j, GridColors.FiltBackLo)
-                    LefImages(10).SetPixel(i, j, GridColors.FiltBackHi)
-                    LefImages(11).SetPixel(i, j, GridColors.DoneBack)
+                    LeftImages(7).SetPixel(i, j, GridColors.CageBackLo)
+                    LeftImages(8).SetPixel(i, j, GridColors.CageBackHi)
+                    LeftImages(9).SetPixel(i, j, GridColors.FiltBackLo)
+                    LeftImages(10).SetPixel(i, j, GridColors.FiltBackHi)
+                    LeftImages(11).SetPixel(i, j, GridColors.DoneBack)
                 End If
             Next
         Next
@@ -282,64 +282,64 @@ Public Class CellPainter
     Private Shared Sub PrepareBottomImages()
         ' initialize bottom images
         For i As Integer = 0 To 11
-            BotImages(i) = New Bitmap(Width - 6, 4)
+            BottomImages(i) = New Bitmap(Width - 6, 4)
         Next
         ' paint bottom images
         For j As Integer = 0 To 3
             For i As Integer = 0 To Width - 7
-                BotImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
-                BotImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
+                BottomImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
+                BottomImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
                 ' From the centre outward: a dark shading row, the dashed cage line, an EdgeDark
                 ' row, then grid background. The dash gaps use the same i Mod 5 = 2 rule as the
                 ' top strips.
                 Select Case j
                     Case 0
-                        BotImages(2).SetPixel(i, j, GridColors.CageDarkLo) ' Cage-Lo
-                        BotImages(3).SetPixel(i, j, GridColors.CageDarkHi) ' Cage-Hi
-                        BotImages(4).SetPixel(i, j, GridColors.FiltDark) ' Filt-Lo
-                        BotImages(5).SetPixel(i, j, GridColors.FiltDark) ' Filt-Hi
-                        BotImages(6).SetPixel(i, j, GridColors.DoneDark) ' Vals-Hi
+                        BottomImages(2).SetPixel(i, j, GridColors.CageDarkLo) ' Cage-Lo
+                        BottomImages(3).SetPixel(i, j, GridColors.CageDarkHi) ' Cage-Hi
+                        BottomImages(4).SetPixel(i, j, GridColors.FiltDark) ' Filt-Lo
+                        BottomImages(5).SetPixel(i, j, GridColors.FiltDark) ' Filt-Hi
+                        BottomImages(6).SetPixel(i, j, GridColors.DoneDark) ' Vals-Hi
                     Case 1
                         If i Mod 5 = 2 Then
-                            BotImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
-                            BotImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
-                            BotImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
-                            BotImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
-                            BotImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
+                            BottomImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
+                            BottomImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
+                            BottomImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
+                            BottomImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
+                            BottomImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
                         Else
-                            BotImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
-                            BotImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
-                            BotImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
-                            BotImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
-                            BotImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
+                            BottomImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
+                            BottomImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
+                            BottomImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
+                            BottomImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
+                            BottomImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
                         End If
                     Case 2
-                        BotImages(2).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Lo
-                        BotImages(3).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Hi
-                        BotImages(4).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Lo
-                        BotImages(5).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Hi
-                        BotImages(6).SetPixel(i, j, GridColors.EdgeDark) ' Vals-Hi
+                        BottomImages(2).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Lo
+                        BottomImages(3).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Hi
+                        BottomImages(4).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Lo
+                        BottomImages(5).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Hi
+                        BottomImages(6).SetPixel(i, j, GridColors.EdgeDark) ' Vals-Hi
                     Case 3
-                        BotImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        BotImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Hi
-                        BotImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Lo
-                        BotImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Hi
-                        BotImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Vals-Hi
+                        BottomImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        BottomImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Hi
+                        BottomImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Lo
+                        BottomImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Hi
+                        BottomImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Vals-Hi
                 End Select
                 ' The selection edge goes on the outermost row 3, dark where the top and left
                 ' strips are light. The other rows take the matching slot's background.
                 If j = 3 Then ' selection layer - selected
-                    BotImages(7).SetPixel(i, j, GridColors.CageDarkHi)
-                    BotImages(8).SetPixel(i, j, GridColors.CageDarkHi)
-                    BotImages(9).SetPixel(i, j, GridColors.FiltDark)
-                    BotImages(10).SetPixel(i, j, GridColors.FiltDark)
-                    BotImages(11).SetPixel(i, j, GridColors.DoneDark)
+                    BottomImages(7).SetPixel(i, j, GridColors.CageDarkHi)
+                    BottomImages(8).SetPixel(i, j, GridColors.CageDarkHi)
+                    BottomImages(9).SetPixel(i, j, GridColors.FiltDark)
+                    BottomImages(10).SetPixel(i, j, GridColors.FiltDark)
+                    BottomImages(11).SetPixel(i, j, GridColors.DoneDark)
                 Else ' selection layer - deselected
-                    BotImages(7).SetPixel(i, j, GridColors.CageBackLo)
-                    BotImages(8).SetPixel(i, j, GridColors.CageBackHi)
-                    BotImages(9).SetPixel(i, j, GridColors.FiltBackLo)
-                    BotImages(10).SetPixel(i, j, GridColors.FiltBackHi)
-                    BotImages(11).SetPixel(i, j, GridColors.DoneBack)
+                    BottomImages(7).SetPixel(i, j, GridColors.CageBackLo)
+                    BottomImages(8).SetPixel(i, j, GridColors.CageBackHi)
+                    BottomImages(9).SetPixel(i, j, GridColors.FiltBackLo)
+                    BottomImages(10).SetPixel(i, j, GridColors.FiltBackHi)
+                    BottomImages(11).SetPixel(i, j, GridColors.DoneBack)
                 End If
             Next
         Next
@@ -352,64 +352,64 @@ Public Class CellPainter
     Private Shared Sub PrepareRightImages()
         ' initialize right images
         For i As Integer = 0 To 11
-            RigImages(i) = New Bitmap(4, Height - 6)
+            RightImages(i) = New Bitmap(4, Height - 6)
         Next
         ' paint right images
         For i As Integer = 0 To 3
             For j As Integer = 0 To Height - 7
-                RigImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
-                RigImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
+                RightImages(0).SetPixel(i, j, GridColors.EmptyBack) ' Empty
+                RightImages(1).SetPixel(i, j, GridColors.DoneEmpty) ' Vacant
                 ' From the centre outward: a dark shading column, the dashed column, an EdgeDark
                 ' column, then grid background. The same column order is used by the right-hand
                 ' corner tiles built by ConT and ConB.
                 Select Case i
                     Case 0
-                        RigImages(2).SetPixel(i, j, GridColors.CageDarkLo) ' Cage-Lo
-                        RigImages(3).SetPixel(i, j, GridColors.CageDarkHi) ' Cage-Hi
-                        RigImages(4).SetPixel(i, j, GridColors.FiltDark) ' Filt-Lo
-                        RigImages(5).SetPixel(i, j, GridColors.FiltDark) ' Filt-Hi
-                        RigImages(6).SetPixel(i, j, GridColors.DoneDark) ' Vals-Hi
+                        RightImages(2).SetPixel(i, j, GridColors.CageDarkLo) ' Cage-Lo
+                        RightImages(3).SetPixel(i, j, GridColors.CageDarkHi) ' Cage-Hi
+                        RightImages(4).SetPixel(i, j, GridColors.FiltDark) ' Filt-Lo
+                        RightImages(5).SetPixel(i, j, GridColors.FiltDark) ' Filt-Hi
+                        RightImages(6).SetPixel(i, j, GridColors.DoneDark) ' Vals-Hi
                     Case 1
                         If j Mod 5 = 2 Then
-                            RigImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
-                            RigImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
-                            RigImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
-                            RigImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
-                            RigImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
+                            RightImages(2).SetPixel(i, j, GridColors.CageBackLo) ' Cage-Lo
+                            RightImages(3).SetPixel(i, j, GridColors.CageBackHi) ' Cage-Hi
+                            RightImages(4).SetPixel(i, j, GridColors.FiltBackLo) ' Filt-Lo
+                            RightImages(5).SetPixel(i, j, GridColors.FiltBackHi) ' Filt-Hi
+                            RightImages(6).SetPixel(i, j, GridColors.DoneBack) ' Vals-Hi
                         Else
-                            RigImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
-                            RigImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
-                            RigImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
-                            RigImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
-                            RigImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
+                            RightImages(2).SetPixel(i, j, GridColors.DashLo) ' Cage-Lo
+                            RightImages(3).SetPixel(i, j, GridColors.DashHi) ' Cage-Hi
+                            RightImages(4).SetPixel(i, j, GridColors.DashLo) ' Filt-Lo
+                            RightImages(5).SetPixel(i, j, GridColors.DashHi) ' Filt-Hi
+                            RightImages(6).SetPixel(i, j, GridColors.DashDone) ' Vals-Hi
                         End If
                     Case 2
-                        RigImages(2).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Lo
-                        RigImages(3).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Hi
-                        RigImages(4).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Lo
-                        RigImages(5).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Hi
-                        RigImages(6).SetPixel(i, j, GridColors.EdgeDark) ' Vals-Hi
+                        RightImages(2).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Lo
+                        RightImages(3).SetPixel(i, j, GridColors.EdgeDark) ' Cage-Hi
+                        RightImages(4).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Lo
+                        RightImages(5).SetPixel(i, j, GridColors.EdgeDark) ' Filt-Hi
+                        RightImages(6).SetPixel(i, j, GridColors.EdgeDark) ' Vals-Hi
                     Case 3
-                        RigImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
-                        RigImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Hi
-                        RigImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Lo
-                        RigImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Hi
-                        RigImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Vals-Hi
+                        RightImages(2).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Lo
+                        RightImages(3).SetPixel(i, j, GridColors.EdgeBack) ' Cage-Hi
+                        RightImages(4).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Lo
+                        RightImages(5).SetPixel(i, j, GridColors.EdgeBack) ' Filt-Hi
+                        RightImages(6).SetPixel(i, j, GridColors.EdgeBack) ' Vals-Hi
                 End Select
                 ' The selection edge sits in the outermost column 3, matching row 3 of the bottom
                 ' strips.
                 If i = 3 Then ' selection layer - selected
-                    RigImages(7).SetPixel(i, j, GridColors.CageDarkHi)
-                    RigImages(8).SetPixel(i, j, GridColors.CageDarkHi)
-                    RigImages(9).SetPixel(i, j, GridColors.FiltDark)
-                    RigImages(10).SetPixel(i, j, GridColors.FiltDark)
-                    RigImages(11).SetPixel(i, j, GridColors.DoneDark)
+                    RightImages(7).SetPixel(i, j, GridColors.CageDarkHi)
+                    RightImages(8).SetPixel(i, j, GridColors.CageDarkHi)
+                    RightImages(9).SetPixel(i, j, GridColors.FiltDark)
+                    RightImages(10).SetPixel(i, j, GridColors.FiltDark)
+                    RightImages(11).SetPixel(i, j, GridColors.DoneDark)
                 Else ' selection layer - deselected
-                    RigImages(7).SetPixel(i, j, GridColors.CageBackLo)
-                    RigImages(8).SetPixel(i, j, GridColors.CageBackHi)
-                    RigImages(9).SetPixel(i, j, GridColors.FiltBackLo)
-                    RigImages(10).SetPixel(i, j, GridColors.FiltBackHi)
-                    RigImages(11).SetPixel(i, j, GridColors.DoneBack)
+                    RightImages(7).SetPixel(i, j, GridColors.CageBackLo)
+                    RightImages(8).SetPixel(i, j, GridColors.CageBackHi)
+                    RightImages(9).SetPixel(i, j, GridColors.FiltBackLo)
+                    RightImages(10).SetPixel(i, j, GridColors.FiltBackHi)
+                    RightImages(11).SetPixel(i, j, GridColors.DoneBack)
                 End If
             Next
         Next
