@@ -926,7 +926,7 @@ Public Class Puzzle
       data = data.Substring(Environment.NewLine.Length)
     End If
 
-    Dim ppp(8) As Integer
+    Dim nextJigPos(8) As Integer
     For i As Integer = 0 To 8
       Jigsaws(i).MaskOn.SetAll(False)
       Jigsaws(i).MaskOff.SetAll(True)
@@ -942,7 +942,7 @@ Public Class Puzzle
     End If
 
     Dim prev As Char = vbNullChar
-    Dim sss As String = String.Empty
+    Dim wordList As String = String.Empty
 
     Dim dp As Integer
     'check if there is embedded data
@@ -950,7 +950,7 @@ Public Class Puzzle
     ' Everything after '$' is an embedded word list, one word per line. SaveToFile writes it this
     ' way.
     If dp >= 0 Then
-      sss = data.Substring(dp + 1)
+      wordList = data.Substring(dp + 1)
       data = data.Substring(0, dp)
     End If
 
@@ -984,11 +984,11 @@ Public Class Puzzle
           ' c has already moved past the cell this 'J' belongs to, so the piece number goes to the
           ' previous cell.
           Cells(c - 1).JigIndex = number
-          Cells(c - 1).JigPos = ppp(number)
-          Jigsaws(number).Cells(ppp(number)) = Cells(c - 1)
+          Cells(c - 1).JigPos = nextJigPos(number)
+          Jigsaws(number).Cells(nextJigPos(number)) = Cells(c - 1)
           Jigsaws(number).MaskOn(c - 1) = True
           Jigsaws(number).MaskOff(c - 1) = False
-          ppp(number) += 1
+          nextJigPos(number) += 1
         ElseIf CStr(prev) = "D" Then
           Diagonals.Enforce = True
         End If
@@ -1017,11 +1017,11 @@ Public Class Puzzle
       Cages(number).AddCell(Cells(c))
     ElseIf CStr(prev) = "J" Then
       Cells(c - 1).JigIndex = number
-      Cells(c - 1).JigPos = ppp(number)
-      Jigsaws(number).Cells(ppp(number)) = Cells(c - 1)
+      Cells(c - 1).JigPos = nextJigPos(number)
+      Jigsaws(number).Cells(nextJigPos(number)) = Cells(c - 1)
       Jigsaws(number).MaskOn(c - 1) = True
       Jigsaws(number).MaskOff(c - 1) = False
-      ppp(number) += 1
+      nextJigPos(number) += 1
     End If
 
     If Jigsaws.Enforce Or Diagonals.Enforce Then
@@ -1029,8 +1029,8 @@ Public Class Puzzle
     End If
 
     If UseCrossWords Then
-      If sss.Length > 0 Then
-        LoadWordsFromData(sss)
+      If wordList.Length > 0 Then
+        LoadWordsFromData(wordList)
       Else
         LoadWordsFromIAS()
       End If
@@ -1057,22 +1057,22 @@ Public Class Puzzle
     Dim sumList(80) As Integer
     Dim sumValue(80) As Integer
     Dim cageArray(80) As Integer
-    Dim cymbol As Integer = -1
+    Dim cellIndex As Integer = -1
 
     For Each ch In data.Substring(i0)
       If CStr(ch) = ":" Then
-        cymbol += 1
-        ' The guard keeps the closing colon, which makes cymbol 81, from writing past the end of
+        cellIndex += 1
+        ' The guard keeps the closing colon, which makes cellIndex 81, from writing past the end of
         ' the array.
-        If cymbol < 81 Then sumList(cymbol) = 0
+        If cellIndex < 81 Then sumList(cellIndex) = 0
       ElseIf CStr(ch) > " " Then
         If Char.IsDigit(ch) Then
-          If cymbol = 81 Then
+          If cellIndex = 81 Then
             MessageBox.Show("Too many cells in PS format", "Read Error", _
                             MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return False
           End If
-          sumList(cymbol) = (sumList(cymbol) * 10 + Integer.Parse(ch))
+          sumList(cellIndex) = (sumList(cellIndex) * 10 + Integer.Parse(ch))
         Else
           MessageBox.Show("Invalid character in PS format", "Read Error", _
                           MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -1081,8 +1081,8 @@ Public Class Puzzle
       End If
     Next
 
-    ' Exactly 81 cells are needed: cymbol ends at 81 only after the closing colon.
-    If cymbol <> 81 Then
+    ' Exactly 81 cells are needed: cellIndex ends at 81 only after the closing colon.
+    If cellIndex <> 81 Then
       MessageBox.Show("Not enough cells in PS format", "Read Error", _
                       MessageBoxButtons.OK, MessageBoxIcon.Warning)
       Return False
@@ -1101,24 +1101,24 @@ Public Class Puzzle
                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Return False
       End If
-      Dim cageNumb As Integer = sumList(i) Mod 256
-      If cageNumb > 255 Then
+      Dim cageId As Integer = sumList(i) Mod 256
+      If cageId > 255 Then
         MessageBox.Show("Invalid cage ID in PS format", "Read Error", _
                         MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Return False
       End If
 
       ' A cell with a zero sum is the root of its own cage, whatever its cage id.
-      If sumValue(i) = 0 Then 'cellNumb is cage root
+      If sumValue(i) = 0 Then
         cageArray(i) = i
         Continue For
       End If
       ' The first cell seen with a given key becomes the root of that cage. Later cells with the
       ' same key join it.
-      If cageMap(cageNumb) = -1 Then
-        cageMap(cageNumb) = i
+      If cageMap(cageId) = -1 Then
+        cageMap(cageId) = i
       End If
-      cageArray(i) = cageMap(cageNumb)
+      cageArray(i) = cageMap(cageId)
     Next
 
     Me.Clear(Diagonals.Enforce)
@@ -1145,21 +1145,21 @@ Public Class Puzzle
   ''=================================================================================
 
   Public Function Validate() As Boolean
-    Dim ng As Integer = 0
-    Dim nCells As Integer = 0
+    Dim sumTotal As Integer = 0
+    Dim nUnsummed As Integer = 0
     Dim hasMulti As Boolean = False
     For n As Integer = 0 To 80
       If Cages(n).Cells.Count > 0 Then
         If Cages(n).StartSum = 0 Then
-          nCells += 1
+          nUnsummed += 1
         Else
           If Not Cages(n).IsValid Then Return False
-          ng += Cages(n).StartSum
+          sumTotal += Cages(n).StartSum
           If Cages(n).Cells.Count > 1 Then hasMulti = True
         End If
       End If
     Next
-    If nCells > 0 Then
+    If nUnsummed > 0 Then
       ' The warning is skipped when there are no summed multi-cell cages or when crosswords are in
       ' use.
       If hasMulti And Not UseCrossWords Then
@@ -1176,7 +1176,7 @@ Public Class Puzzle
 
       ' 405 is 9 rows of 45 (1 + 2 + ... + 9). Each unsummed cage holds at least one cell worth at
       ' least 1, so the known sums plus one per unsummed cage cannot exceed 405.
-      If ng + nCells > 405 Then
+      If sumTotal + nUnsummed > 405 Then
         MessageBox.Show( _
          "Total of cage sums cannot be greater than 405", _
          "Validation Error", _
@@ -1185,9 +1185,9 @@ Public Class Puzzle
         Return False
       End If
     Else
-      If ng <> 405 Then
+      If sumTotal <> 405 Then
         MessageBox.Show( _
-         "Total of cage sums should be 405, not " & ng, _
+         "Total of cage sums should be 405, not " & sumTotal, _
          "Validation Error", _
          MessageBoxButtons.OK, _
          MessageBoxIcon.Warning)
