@@ -248,16 +248,16 @@ Public MustInherit Class Problem
       Loop
       Dim r As Integer
       Dim c As ColHeader = Me.Root.Right
-      Dim [dim] As ColHeader
+      Dim column As ColHeader
       r = 0
       Do Until c.IsRoot
         If c.Size = n Then
           If c.Down.IsHeader Then
-            [dim] = c
+            column = c
             r = Int32.MaxValue
           Else
             If c.Down.Row.RandomID > r Then
-              [dim] = c
+              column = c
               r = c.Down.Row.RandomID
             End If
           End If
@@ -265,11 +265,11 @@ Public MustInherit Class Problem
         c = c.Right
       Loop
       'cover this column
-      [dim].Cover()
+      column.Cover()
       'walk down, move along and recurse
       Dim rh, nd As Node
-      rh = [dim].Down
-      Do Until rh Is [dim]
+      rh = column.Down
+      Do Until rh Is column
         nd = rh.Right
         Do
           nd.Header.Cover()
@@ -293,7 +293,7 @@ Public MustInherit Class Problem
         rh = rh.Down
       Loop
       'uncover this column
-      [dim].Uncover()
+      column.Uncover()
     End If
   End Sub
 
@@ -322,21 +322,21 @@ Public MustInherit Class Problem
       ' minimum.
       Dim r As Integer = Int32.MaxValue
       Dim c As ColHeader = Me.Root.Right
-      Dim [dim] As ColHeader
+      Dim column As ColHeader
       Do Until c.IsRoot
         If c.Size < r Then
-          [dim] = c
+          column = c
           r = c.Size
           If r = n Then Exit Do
         End If
         c = c.Right
       Loop
       'cover this column
-      [dim].Cover()
+      column.Cover()
       'walk down, move along and recurse
       Dim rh, nd As Node
-      rh = [dim].Down
-      Do Until rh Is [dim]
+      rh = column.Down
+      Do Until rh Is column
         nd = rh.Right
         Do
           nd.Header.Cover()
@@ -360,7 +360,7 @@ Public MustInherit Class Problem
         rh = rh.Down
       Loop
       'uncover this column
-      [dim].Uncover()
+      column.Uncover()
     End If
   End Sub
 
