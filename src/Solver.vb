@@ -559,10 +559,10 @@ Public Class Solver
             If sg.CanDoSumTest Then
 
                 'find borders
-                Dim bords As BorderSetCollection = sg.GetBorderSets()
+                Dim borderSets As BorderSetCollection = sg.GetBorderSets()
 
                 'find differences
-                For Each b As BorderSet In bords
+                For Each b As BorderSet In borderSets
                     If b.HasInnieOutieDifference(Execute) Then
                         LastHint = "Eliminations on innie-outie difference in " & sg.Name
                         Return True
@@ -841,30 +841,30 @@ Public Class Solver
         ' The outer 2, 3 and then 4 rows or columns are built up from each edge, so all smaller
         ' line sets are tried before larger ones.
         Dim bmNothing As New BitMask(False)
-        Dim bm As BitMask = Puzzle.Rows(0).MaskOn.Or(Puzzle.Rows(1).MaskOn)
-        If FoundLOL2(bm, 2, 0, bmNothing, 0, Execute, "rows 1-2") Then Return True
-        Dim bm17leftrows As BitMask = Puzzle.Rows(8).MaskOn.Or(Puzzle.Rows(7).MaskOn)
-        If FoundLOL2(bm17leftrows, 2, 0, bmNothing, 0, Execute, "rows 8-9") Then Return True
-        Dim bm1 As BitMask = Puzzle.Columns(0).MaskOn.Or(Puzzle.Columns(1).MaskOn)
-        If FoundLOL2(bm1, 2, 0, bmNothing, 0, Execute, "columns 1-2") Then Return True
-        Dim bm17right As BitMask = Puzzle.Columns(8).MaskOn.Or(Puzzle.Columns(7).MaskOn)
-        If FoundLOL2(bm17right, 2, 0, bmNothing, 0, Execute, "columns 8-9") Then Return True
-        bm = bm.Or(Puzzle.Rows(2).MaskOn)
-        If FoundLOL2(bm, 3, 0, bmNothing, 0, Execute, "rows 1-3") Then Return True
-        bm17leftrows = bm17leftrows.Or(Puzzle.Rows(6).MaskOn)
-        If FoundLOL2(bm17leftrows, 3, 0, bmNothing, 0, Execute, "rows 7-9") Then Return True
-        bm1 = bm1.Or(Puzzle.Columns(2).MaskOn)
-        If FoundLOL2(bm1, 3, 0, bmNothing, 0, Execute, "columns 1-3") Then Return True
-        bm17right = bm17right.Or(Puzzle.Columns(6).MaskOn)
-        If FoundLOL2(bm17right, 3, 0, bmNothing, 0, Execute, "columns 7-9") Then Return True
-        bm = bm.Or(Puzzle.Rows(3).MaskOn)
-        If FoundLOL2(bm, 4, 0, bmNothing, 0, Execute, "rows 1-4") Then Return True
-        bm17leftrows = bm17leftrows.Or(Puzzle.Rows(5).MaskOn)
-        If FoundLOL2(bm17leftrows, 4, 0, bmNothing, 0, Execute, "rows 6-9") Then Return True
-        bm1 = bm1.Or(Puzzle.Columns(3).MaskOn)
-        If FoundLOL2(bm1, 4, 0, bmNothing, 0, Execute, "columns 1-4") Then Return True
-        bm17right = bm17right.Or(Puzzle.Columns(5).MaskOn)
-        If FoundLOL2(bm17right, 4, 0, bmNothing, 0, Execute, "columns 6-9") Then Return True
+        Dim bmTop As BitMask = Puzzle.Rows(0).MaskOn.Or(Puzzle.Rows(1).MaskOn)
+        If FoundLOL2(bmTop, 2, 0, bmNothing, 0, Execute, "rows 1-2") Then Return True
+        Dim bmBottom As BitMask = Puzzle.Rows(8).MaskOn.Or(Puzzle.Rows(7).MaskOn)
+        If FoundLOL2(bmBottom, 2, 0, bmNothing, 0, Execute, "rows 8-9") Then Return True
+        Dim bmLeft As BitMask = Puzzle.Columns(0).MaskOn.Or(Puzzle.Columns(1).MaskOn)
+        If FoundLOL2(bmLeft, 2, 0, bmNothing, 0, Execute, "columns 1-2") Then Return True
+        Dim bmRight As BitMask = Puzzle.Columns(8).MaskOn.Or(Puzzle.Columns(7).MaskOn)
+        If FoundLOL2(bmRight, 2, 0, bmNothing, 0, Execute, "columns 8-9") Then Return True
+        bmTop = bmTop.Or(Puzzle.Rows(2).MaskOn)
+        If FoundLOL2(bmTop, 3, 0, bmNothing, 0, Execute, "rows 1-3") Then Return True
+        bmBottom = bmBottom.Or(Puzzle.Rows(6).MaskOn)
+        If FoundLOL2(bmBottom, 3, 0, bmNothing, 0, Execute, "rows 7-9") Then Return True
+        bmLeft = bmLeft.Or(Puzzle.Columns(2).MaskOn)
+        If FoundLOL2(bmLeft, 3, 0, bmNothing, 0, Execute, "columns 1-3") Then Return True
+        bmRight = bmRight.Or(Puzzle.Columns(6).MaskOn)
+        If FoundLOL2(bmRight, 3, 0, bmNothing, 0, Execute, "columns 7-9") Then Return True
+        bmTop = bmTop.Or(Puzzle.Rows(3).MaskOn)
+        If FoundLOL2(bmTop, 4, 0, bmNothing, 0, Execute, "rows 1-4") Then Return True
+        bmBottom = bmBottom.Or(Puzzle.Rows(5).MaskOn)
+        If FoundLOL2(bmBottom, 4, 0, bmNothing, 0, Execute, "rows 6-9") Then Return True
+        bmLeft = bmLeft.Or(Puzzle.Columns(3).MaskOn)
+        If FoundLOL2(bmLeft, 4, 0, bmNothing, 0, Execute, "columns 1-4") Then Return True
+        bmRight = bmRight.Or(Puzzle.Columns(5).MaskOn)
+        If FoundLOL2(bmRight, 4, 0, bmNothing, 0, Execute, "columns 6-9") Then Return True
         Return False
     End Function
     Private Function FoundLOL2(ByVal bm1 As BitMask, ByVal sz1 As Integer, ByVal sp As Integer, ByVal bm2 As BitMask, ByVal sz2 As Integer, ByVal Execute As Boolean, ByVal name As String) As Boolean
@@ -891,8 +891,8 @@ Public Class Solver
                     ' placements in these two leftover sets.
                     Dim EliminationMade As Boolean = False
                     For i As Integer = 1 To 9
-                        Dim onlySmallDigit As Boolean = False
-                        Dim onlyLargeDigit As Boolean = False
+                        Dim largeHasCandidate As Boolean = False
+                        Dim smallHasCandidate As Boolean = False
                         Dim nsml As Integer = 0
                         Dim nlrg As Integer = 0
                         ' nlrg counts placements of i in bms and nsml counts them in xt. The two
@@ -901,14 +901,14 @@ Public Class Solver
                             If Puzzle.Cells(m).Digit = i Then
                                 nlrg += 1
                             ElseIf Puzzle.Cells(m).Candidates(i).Available Then
-                                onlySmallDigit = True
+                                largeHasCandidate = True
                             End If
                         Next
                         For Each m As Integer In xt
                             If Puzzle.Cells(m).Digit = i Then
                                 nsml += 1
                             ElseIf Puzzle.Cells(m).Candidates(i).Available Then
-                                onlyLargeDigit = True
+                                smallHasCandidate = True
                             End If
                         Next
 
@@ -958,7 +958,7 @@ Public Class Solver
                             End If
 
 
-                        ElseIf onlySmallDigit And Not onlyLargeDigit Then
+                        ElseIf largeHasCandidate And Not smallHasCandidate Then
                             ' The counts are equal and only bms has open candidates for i. Placing
                             ' i in bms would unbalance the sets, so i is removed from all of bms.
                             LastHint = "Law of Leftovers eliminations in " & name
@@ -969,7 +969,7 @@ Public Class Solver
                                     Puzzle.Cells(m).Candidates(i).Eliminate()
                                 End If
                             Next
-                        ElseIf onlyLargeDigit And Not onlySmallDigit Then
+                        ElseIf smallHasCandidate And Not largeHasCandidate Then
                             ' This is the mirror case: only xt has open candidates for i at equal
                             ' counts, so i is removed from xt.
                             LastHint = "Law of Leftovers eliminations in " & name
