@@ -14,7 +14,7 @@ Public Class Hashes
   Public Shared Sub Initialize()
     Dim i As Integer
     For i = 0 To UpperBound
-      IndexMaskOn(i) = CShort(1 << i)
+      IndexMaskOn(i) = 1 << i
       IndexMaskOff(i) = Maximum - IndexMaskOn(i)
     Next
 
@@ -118,7 +118,7 @@ Public Class Hash
     Return Hashes.Item(Me.Index Or hs.Index)
   End Function
 
-  Public ReadOnly Property A() As String
+  Public ReadOnly Property Description() As String
     Get
       Return Me.Index & " = " & Me.ValueString
     End Get

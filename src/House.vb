@@ -175,7 +175,7 @@ Public Class House
     Dim RemCount As Integer
     Dim RemHash As Hash
     Dim PeerIndex As Integer
-    Dim DgtIndex3 As Integer
+    Dim DgtIndex As Integer
     Dim Eliminated As Boolean
     Dim AvailableIndex As Integer
 
@@ -210,12 +210,12 @@ Public Class House
           PeerHash = NewCellHash.Complement.And(AvailHash)
           For Each PeerIndex In PeerHash.Members
             'Digits for naked
-            For Each DgtIndex3 In NewDgtHash.Members
+            For Each DgtIndex In NewDgtHash.Members
               'Still available?
-              If Cells(PeerIndex).Candidates(DgtIndex3 + 1).Available Then
+              If Cells(PeerIndex).Candidates(DgtIndex + 1).Available Then
                 If Not Execute Then Return True
                 'Yes - eliminate it
-                Cells(PeerIndex).Candidates(DgtIndex3 + 1).Eliminate()
+                Cells(PeerIndex).Candidates(DgtIndex + 1).Eliminate()
                 Eliminated = True
               End If
             Next

@@ -44,7 +44,7 @@ Public Class WordCages
     ''' </summary>
     Private Sub AddCagesForLine(ByVal lin As House)
         Dim i, len, st As Integer
-        Dim com As Boolean
+        Dim inRun As Boolean
 
         st = 0
         ' A run starting at 8 could only be one cell long, so the scan stops there.
@@ -52,14 +52,14 @@ Public Class WordCages
             If lin.Cells(st).Cage.IsActive Then
                 st = st + 1
             Else
-                i = st : len = 0 : com = True
-                While com
+                i = st : len = 0 : inRun = True
+                While inRun
                     If lin.Cells(i).Cage.IsActive Then
-                        com = False
+                        inRun = False
                     Else
                         len = len + 1 : i = i + 1
                         ' Stops at the line end so Cells(9) is never read.
-                        If i > 8 Then com = False
+                        If i > 8 Then inRun = False
                     End If
                 End While
 
