@@ -77,7 +77,7 @@ Partial Public Class Form1
         Me.MenuLinesPosh = New System.Windows.Forms.MenuItem()
         Me.MenuPrintMarkers = New System.Windows.Forms.MenuItem()
         Me.MenuWords = New System.Windows.Forms.MenuItem()
-        Me.MenuItem1 = New System.Windows.Forms.MenuItem()
+        Me.MenuHelp = New System.Windows.Forms.MenuItem()
         Me.MenuHelpInfo = New System.Windows.Forms.MenuItem()
         Me.MenuAbout = New System.Windows.Forms.MenuItem()
         Me.saveDlg = New System.Windows.Forms.SaveFileDialog()
@@ -166,7 +166,7 @@ Partial Public Class Form1
         '
         'Menu1
         '
-        Me.Menu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuFile, Me.MenuEdit, Me.MenuTools, Me.MenuSum, Me.MenuSolver, Me.MenuOptions, Me.MenuItem1})
+        Me.Menu1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuFile, Me.MenuEdit, Me.MenuTools, Me.MenuSum, Me.MenuSolver, Me.MenuOptions, Me.MenuHelp})
         '
         'MenuFile
         '
@@ -534,11 +534,11 @@ Partial Public Class Form1
         Me.MenuWords.Index = 6
         Me.MenuWords.Text = "Crossword Killer..."
         '
-        'MenuItem1
+        'MenuHelp
         '
-        Me.MenuItem1.Index = 6
-        Me.MenuItem1.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuHelpInfo, Me.MenuAbout})
-        Me.MenuItem1.Text = "Help"
+        Me.MenuHelp.Index = 6
+        Me.MenuHelp.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.MenuHelpInfo, Me.MenuAbout})
+        Me.MenuHelp.Text = "Help"
         '
         'MenuHelpInfo
         '
@@ -715,7 +715,7 @@ Partial Public Class Form1
         '
         'GridBox
         '
-        Me.GridBox.BackColor = System.Drawing.Color.FromArgb(CType(CType(211, Byte), Integer), CType(CType(212, Byte), Integer), CType(CType(215, Byte), Integer))
+        Me.GridBox.BackColor = System.Drawing.Color.FromArgb(211, 212, 215)
         Me.GridBox.Location = New System.Drawing.Point(5, 5)
         Me.GridBox.Name = "GridBox"
         Me.GridBox.Size = New System.Drawing.Size(408, 408)

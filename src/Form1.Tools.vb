@@ -565,7 +565,7 @@ Partial Public Class Form1
         Clipboard.SetDataObject(Puzzle.GetSQString(), True)
     End Sub
 
-    Private Sub MenuCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCopyPS.Click
+    Private Sub MenuCopyPS_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuCopyPS.Click
         Dim Content As String
         Dim i As Integer
 

@@ -152,7 +152,7 @@ Friend WithEvents MenuCompare180 As System.Windows.Forms.MenuItem
 Friend WithEvents MenuDLX As System.Windows.Forms.MenuItem
 Friend WithEvents MenuJigsaw As System.Windows.Forms.MenuItem
 Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
-Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
+Friend WithEvents MenuHelp As System.Windows.Forms.MenuItem
 Friend WithEvents MenuHelpInfo As System.Windows.Forms.MenuItem
 Friend WithEvents MenuThickBorders As System.Windows.Forms.MenuItem
 Friend WithEvents MenuAbout As System.Windows.Forms.MenuItem
