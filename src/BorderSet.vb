@@ -72,7 +72,7 @@ Public Class BorderSet
     'or when Execute = False and an eliminating combination can be found
     Dim icEmpty As Cell = Me.Innies.FirstEmpty
     Dim cage As New CageForTemp(Me.Outies.EmptyCount)
-    cage.Clear(False)
+    cage.Clear(0)
 
     Dim co As Cell
     For Each co In Me.Outies
@@ -113,7 +113,7 @@ Public Class BorderSet
     'or when Execute = False and an eliminating combination can be found
     Dim oEmpty As Cell = Me.Outies.FirstEmpty
     Dim cage As New CageForTemp(Me.Innies.EmptyCount)
-    cage.Clear(False)
+    cage.Clear(0)
 
     Dim ci As Cell
     For Each ci In Me.Innies

@@ -102,8 +102,7 @@ Public Class FormHelp
     ''' a height of 17.3 with ws 4 turns y 100 into 121.
     ''' </summary>
     Private Overloads Sub DrawString(ByVal g As Graphics, ByRef y As Integer, ByVal s As String, ByVal ft As Font, ByVal ws As Integer)
-        Dim sz As New SizeF
-        sz = g.MeasureString(s, ft, PictureBox1.Width, StringFormat.GenericDefault)
+        Dim sz As SizeF = g.MeasureString(s, ft, PictureBox1.Width, StringFormat.GenericDefault)
         g.DrawString(s, ft, SystemBrushes.WindowText, New RectangleF(0, y, PictureBox1.Width, sz.Height))
         ' y is ByRef so successive calls stack their paragraphs without overlap.
         y = CInt(y + (sz.Height + ws))

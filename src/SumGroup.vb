@@ -298,7 +298,6 @@ Public Class SumGroup
                                         c += 1
                                         q = cel
                                     End If
-                                ElseIf Group.ContainsCell(cel.Index) Then
                                 End If
                             Next
                             If p > 0 Then
