@@ -4,13 +4,13 @@ Namespace DLX
 ''' constraint.
 ''' </summary>
 Public Enum HeaderType
-    [Root]
-    [Cell]
-    [Row]
-    [Col]
-    [Nonet]
-    [Diag]
-    [Cage]
-    [Word]
+    Root
+    Cell
+    Row
+    Col
+    Nonet
+    Diag
+    Cage
+    Word
 End Enum
 End Namespace
