@@ -271,22 +271,22 @@ Public Class Puzzle
     DigitsPlaced = 0
 
     ' ConstraintsChanged is called only if one of the divisions actually changed.
-    Dim rc As Boolean = False
+    Dim changed As Boolean = False
     If Not Boxes.Enforce Then
       Boxes.Enforce = True
-      rc = True
+      changed = True
     End If
     If Jigsaws.Enforce Then
       Jigsaws.Enforce = False
-      rc = True
+      changed = True
     End If
     If Diagonals.Enforce <> useDiagonals Then
       Diagonals.Enforce = useDiagonals
-      rc = True
+      changed = True
     End If
     HasJigsaws = False
     HasSolution = False
-    If rc Then ConstraintsChanged()
+    If changed Then ConstraintsChanged()
 
     UseCrossWords = False
     ShowLetters = False
