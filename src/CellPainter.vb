@@ -56,10 +56,6 @@ Public Class CellPainter
     Public Shared SFont As New Font("Courier New", 8)
     Public Shared BFont As New Font("Courier New", 18, FontStyle.Bold)
 
-    ''' <summary> brush used in cage painting </summary>
-    Public Shared BackBrush As New System.Drawing.SolidBrush(GridColors.CageBackLo)
-    Public Shared BackBrushHi As New System.Drawing.SolidBrush(GridColors.CageBackHi)
-
     ''' <summary> pen to erase cage with grid background colour </summary>
     Public Shared CageBack As New Pen(GridColors.CageBackLo)
     Public Shared CageBackHi As New Pen(GridColors.CageBackHi)
@@ -75,11 +71,9 @@ Public Class CellPainter
     Public Shared PenDiagonal As New Pen(GridColors.Diagonal)
 
 
-    Public Shared FilterLo As New SolidBrush(GridColors.FiltBackLo)
     Public Shared FilterLoPen As New Pen(GridColors.FiltBackLo)
     Public Shared FilterPenLight As New Pen(GridColors.FiltLite)
     Public Shared FilterPenDark As New Pen(GridColors.FiltDark)
-    Public Shared FilterHi As New SolidBrush(GridColors.FiltBackHi)
     Public Shared FilterHiPen As New Pen(GridColors.FiltBackHi)
     Public Shared Eraser As New Pen(GridColors.EdgeErase)
     Public Shared ForeSum1 As New SolidBrush(Color.Black)
